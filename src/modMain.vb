@@ -17,13 +17,13 @@ Partial Module modMain
     '-------------------------------------------------------------------------------
     Friend gsError As String
     '   Application version numbers
-    Friend giMajor As Integer = CInt(Decrypt("KXYW=OJK<xKo^\CaJ]e[", "", "", gsError))
+    Friend giMajor As Integer = CInt(Val(Decrypt("KXYW=OJK<xKo^\CaJ]e[", "", "", gsError)))
     ''' <summary>
-    ''' These fields are set when the module is first used. CInt throws if Decrypt returns text that
-    ''' is not a whole number, so a failure here stops the module from initializing.
+    ''' These fields are set when the module is first used. Val reads text that is not a number,
+    ''' such as the empty string of a failed Decrypt, as 0, so the module always initializes.
     ''' </summary>
-    Friend giMinor As Integer = CInt(Decrypt("[jhYb=PAJH;jRFlsi]z[", "", "", gsError))
-    Friend giBuild As Integer = CInt(Decrypt("KXYW=OJK<xKo^\CaJ]e[", "", "", gsError))
+    Friend giMinor As Integer = CInt(Val(Decrypt("[jhYb=PAJH;jRFlsi]z[", "", "", gsError)))
+    Friend giBuild As Integer = CInt(Val(Decrypt("KXYW=OJK<xKo^\CaJ]e[", "", "", gsError)))
     '   Application Version
     Friend gsAppVersion As String = giMajor.ToString & "." & giMinor.ToString & "." & CStr(giBuild)
     '-------------------------------------------------------------------------------
