@@ -113,9 +113,10 @@ Partial Module modMain
     End Sub
 
     ''' <summary>
-    ''' Recursive binary search over iLow..iHigh, which must already be in the order String.Compare
-    ''' gives these names. iPosition receives the matching index, or -1 when the range empties or an
-    ''' exception occurs. With duplicate names any one of the matches may be returned.
+    ''' Recursive binary search over iLow..iHigh, which must already be in the order
+    ''' QuickSortPasswordList gives these names. iPosition receives the matching index, or -1 when the
+    ''' range empties or an exception occurs. With duplicate names any one of the matches may be
+    ''' returned.
     ''' </summary>
     Public Sub BinSearchPasswordList(ByRef PasswordList() As clsPasswordElement, ByVal sKey As String, ByVal iLow As Integer, ByVal iHigh As Integer, ByRef iPosition As Integer, ByVal bCase As Boolean)
         Dim iMid As Integer
@@ -127,20 +128,29 @@ Partial Module modMain
                 If Not PasswordList(iMid).EntryName Is Nothing AndAlso String.IsInterned(PasswordList(iMid).EntryName) Is Nothing Then
                     String.Intern(PasswordList(iMid).EntryName)
                 End If
+                ' As in QuickSortPasswordList, the shorter trimmed name is left-padded with spaces,
+                ' so names compare right-aligned.
+                Dim sMidName As String = Trim(PasswordList(iMid).EntryName)
+                Dim sPadKey As String = Trim(sKey)
+                If sPadKey.Length < sMidName.Length Then
+                    sPadKey = Space(sMidName.Length - sPadKey.Length) & sPadKey
+                Else
+                    sMidName = Space(sPadKey.Length - sMidName.Length) & sMidName
+                End If
 
                 ' When bCase is True the comparison ignores case; when False it is case-sensitive.
                 If bCase = True Then
-                    If String.Compare(sKey, PasswordList(iMid).EntryName, True) = 0 Then
+                    If String.Compare(sPadKey, sMidName, True) = 0 Then
                         iPosition = iMid
-                    ElseIf String.Compare(sKey, PasswordList(iMid).EntryName, True) < 0 Then
+                    ElseIf String.Compare(sPadKey, sMidName, True) < 0 Then
                         BinSearchPasswordList(PasswordList, sKey, iLow, iMid - 1, iPosition, bCase)
                     Else
                         BinSearchPasswordList(PasswordList, sKey, iMid + 1, iHigh, iPosition, bCase)
                     End If
                 Else
-                    If String.Compare(sKey, PasswordList(iMid).EntryName, False) = 0 Then
+                    If String.Compare(sPadKey, sMidName, False) = 0 Then
                         iPosition = iMid
-                    ElseIf String.Compare(sKey, PasswordList(iMid).EntryName, False) < 0 Then
+                    ElseIf String.Compare(sPadKey, sMidName, False) < 0 Then
                         BinSearchPasswordList(PasswordList, sKey, iLow, iMid - 1, iPosition, bCase)
                     Else
                         BinSearchPasswordList(PasswordList, sKey, iMid + 1, iHigh, iPosition, bCase)
