@@ -125,7 +125,7 @@ Friend Class frmSimplePasswordManager
                 .PwdDateCreated = DateStamp()
                 If Not String.Equals(sShownPwd, String.Empty) Then
                     .ChangeHistory = If(String.Equals(sShownHistory, String.Empty), "", sShownHistory & vbCrLf) & _
-                                     Trim(sShownPwdDate) & "  " & sShownPwd
+                                     If(String.Equals(Trim(sShownPwdDate), String.Empty), "", Trim(sShownPwdDate) & "  ") & sShownPwd
                 End If
             End If
             .PasswordNote = tbxPwdNotes.Text
