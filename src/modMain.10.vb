@@ -38,7 +38,7 @@ Partial Module modMain
             Else
                 .StartPosition = FormStartPosition.CenterParent
             End If
-            iResult = CInt(.ShowDialog())
+            iResult = CInt(.ShowDialog(Form.ActiveForm))
             .Dispose()
         End With
         Return iResult
