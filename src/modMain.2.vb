@@ -189,7 +189,7 @@ Partial Module modMain
                         String.Intern(sOuterError)
                     End If
 
-                    If String.Equals(Trim(sInnerError), String.Empty) AndAlso String.Equals(Trim(sOuterError), String.Empty) Then
+                    If String.Equals(Trim(sInnerError), String.Empty) AndAlso String.Equals(Trim(sOuterError), String.Empty) AndAlso String.Equals(sVerifyHashTag, "Simple Password Manager 1.0") Then
                         'the password matched given parameter so we can proceed
                         GVar.Pwd = sPassword
                         GVar.Valid = True
@@ -204,7 +204,7 @@ Partial Module modMain
                                 String.Intern(sOuterError)
                             End If
 
-                            If String.Equals(Trim(sInnerError), String.Empty) AndAlso String.Equals(Trim(sOuterError), String.Empty) Then
+                            If String.Equals(Trim(sInnerError), String.Empty) AndAlso String.Equals(Trim(sOuterError), String.Empty) AndAlso String.Equals(sVerifyHashTag, "Simple Password Manager 1.0") Then
                                 'verified
                                 GVar.Valid = True
                             Else

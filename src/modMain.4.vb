@@ -20,8 +20,8 @@ Partial Module modMain
     Friend Function LoadSPMFile(ByVal sFileName As String) As clsPasswordManager
 
         ' Rebuilds a clsPasswordManager from the vault file at sFileName. It returns Nothing when
-        ' the file cannot be opened, is empty or blank, lacks the outer begin or end tag, or when
-        ' any exception is raised while the text is parsed. It never returns a partly filled
+        ' the file cannot be opened, is empty or blank, lacks the outer begin or end tag, when a
+        ' field does not decrypt, or when any exception is raised while the text is parsed. It never returns a partly filled
         ' object. GVar.Pwd and GVar.HomeSite are read for every decrypted field, so both must be
         ' set before this is called.
         Dim sLoadFile As String
@@ -259,6 +259,7 @@ Partial Module modMain
                             ' receives. Every text field in the file is read with this same pair
                             ' in this same order.
                             oSPM.AppName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                            If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                             ' Moving iPos past the end tag ensures the next search cannot find
                             ' this field's own tags again.
                             iPos = iEndPos + sAppNameEnd.Length
@@ -282,6 +283,7 @@ Partial Module modMain
                                 ' here, so files are parsed the same way whatever version they
                                 ' carry.
                                 oSPM.AppVersion = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                 iPos = iEndPos + sAppVersionEnd.Length
                             End If
                         End If
@@ -505,6 +507,7 @@ Partial Module modMain
                                                                     ' AppName, with GVar.Pwd removed first and
                                                                     ' GVar.HomeSite second.
                                                                     oSPM.PasswordList(iCnt).EntryName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sEntryNameEnd.Length
                                                                 End If
                                                             End If
@@ -523,6 +526,7 @@ Partial Module modMain
                                                                     ' LoginName is encrypted with the same two layers as
                                                                     ' EntryName.
                                                                     oSPM.PasswordList(iCnt).LoginName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sLoginNameEnd.Length
                                                                 End If
                                                             End If
@@ -542,6 +546,7 @@ Partial Module modMain
                                                                     ' names. The day counts and flags read next are
                                                                     ' plain text.
                                                                     oSPM.PasswordList(iCnt).NameDateCreated = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sNameDateCreatedEnd.Length
                                                                 End If
                                                             End If
@@ -901,6 +906,7 @@ Partial Module modMain
                                                                                                         ' own ExcChar tag and is decrypted with the same two
                                                                                                         ' layers as the other text fields.
                                                                                                         oSPM.PasswordList(iCnt).NameGenSetup.ExcludeChars(iECCnt) = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                                                        If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                                                         iPos = iEndPos + sExcCharEnd.Length
                                                                                                     Else
                                                                                                         'EndTag not found for this entry.
@@ -949,6 +955,7 @@ Partial Module modMain
                                                                     ' fails to decrypt is still assigned whatever
                                                                     ' Decrypt returns.
                                                                     oSPM.PasswordList(iCnt).Password = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPasswordEnd.Length
                                                                 End If
                                                             End If
@@ -967,6 +974,7 @@ Partial Module modMain
                                                                     ' PwdDateCreated is stored encrypted, like
                                                                     ' NameDateCreated.
                                                                     oSPM.PasswordList(iCnt).PwdDateCreated = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPwdDateCreatedEnd.Length
                                                                 End If
                                                             End If
@@ -1295,6 +1303,7 @@ Partial Module modMain
                                                                                                         iECCnt += 1 : ReDim Preserve oSPM.PasswordList(iCnt).PwdGenSetup.ExcludeChars(iECCnt)
                                                                                                         sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
                                                                                                         oSPM.PasswordList(iCnt).PwdGenSetup.ExcludeChars(iECCnt) = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                                                        If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                                                         iPos = iEndPos + sExcCharEnd.Length
                                                                                                     Else
                                                                                                         'EndTag not found for this entry.
@@ -1342,6 +1351,7 @@ Partial Module modMain
                                                                     ' The note is decrypted as a single block containing
                                                                     ' everything between its tags.
                                                                     oSPM.PasswordList(iCnt).PasswordNote = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPasswordNoteEnd.Length
                                                                 End If
                                                             End If
@@ -1360,6 +1370,7 @@ Partial Module modMain
                                                                     ' ChangeHistory is the last field read for an entry.
                                                                     ' It is decrypted as a single block, like the note.
                                                                     oSPM.PasswordList(iCnt).ChangeHistory = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
+                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sChangeHistoryEnd.Length
                                                                 End If
                                                             End If

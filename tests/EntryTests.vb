@@ -184,6 +184,14 @@ Module EntryTests
         Check(PMOEqual(Reload("a.spd"), pm), "read back equal")
         Dim bValid As Boolean
         Check(LoadPasswordManager("a.spd", New clsPasswordManager, bValid, "other") AndAlso Not bValid, "other password refused")
+        Dim sError As String = Nothing
+        Dim sLines As String() = File.ReadAllLines("a.spd")
+        File.WriteAllLines("tag.spd", {sLines(0), SPMTool.Encrypt(SPMTool.Encrypt("Other 2.0", "", "", sError), "", PASSWORD, sError), sLines(2)})
+        Check(LoadPasswordManager("tag.spd", New clsPasswordManager, bValid, PASSWORD) AndAlso Not bValid, "another header tag refused")
+        Dim iStart As Integer = sLines(2).IndexOf(SPMTool.Hash("<LoginName>")) + SPMTool.Hash("<LoginName>").Length
+        Dim iEnd As Integer = sLines(2).IndexOf(SPMTool.Hash("</LoginName>"))
+        File.WriteAllLines("field.spd", {sLines(0), sLines(1), sLines(2).Substring(0, iStart) & SPMTool.Encrypt("x", "", "other", sError) & sLines(2).Substring(iEnd)})
+        Check(Not LoadPasswordManager("field.spd", New clsPasswordManager, bValid, PASSWORD), "a field that does not decrypt fails the load")
         Check(Not (Generate(pm.PasswordList(0).PwdGenSetup).Contains("0") OrElse Generate(pm.PasswordList(0).PwdGenSetup).Contains("O")), "excluded characters")
     End Sub
 
