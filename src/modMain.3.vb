@@ -26,6 +26,7 @@ Partial Module modMain
                         exceeded = False
                         entryName = Trim(pmo.PasswordList(loopCounter).NameDateCreated)
                         String.Intern(entryName)
+                        InsideWorkString = String.Empty
                         If Not String.Equals(entryName, String.Empty) Then
                             ' The date sits in characters 12 to 23. A trimmed value shorter than
                             ' 24 characters throws and stops the whole scan.
@@ -53,6 +54,7 @@ Partial Module modMain
                         If Not exceeded Then
                             entryName = Trim(pmo.PasswordList(loopCounter).PwdDateCreated)
                             String.Intern(entryName)
+                            InsideWorkString = String.Empty
                             If Not String.Equals(entryName, String.Empty) Then
                                 InsideWorkString = Trim(entryName.Substring(12, 12))
                                 String.Intern(InsideWorkString)

@@ -124,10 +124,13 @@ Module EntryTests
         oDue.PwdDaysToChange = 90
         oNotDue.NameDateCreated = sOld
         oNotDue.NameDaysToChange = 101
-        LaterStart(Vault(oDue, oNotDue))
+        Dim oNoDates As clsPasswordElement = Entry("Car")
+        oNoDates.PwdDaysToChange = 1
+        LaterStart(Vault(oDue, oNotDue, oNoDates))
         QueueLogin()
         Ui.When(Of clsMsgWin)(Sub(m)
                                   Check(m.rtbMessage.Text.Contains("Bank") AndAlso Not m.rtbMessage.Text.Contains("Shop"), "due entry listed")
+                                  Check(Not m.rtbMessage.Text.Contains("Car"), "an entry without dates is not due")
                                   AnswerYes(m)
                               End Sub)
         Ui.When(Of frmSimplePasswordManager)(Sub(f) f.Close())
