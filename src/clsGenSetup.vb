@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Settings that modMain.Generate reads to build a login name or a password. The defaults give
-''' 8 to 11 mixed letters and digits.
+''' 8 to 12 mixed letters and digits.
 ''' </summary>
 Friend Class clsGenSetup
     Friend Property MinLength As Integer = 8

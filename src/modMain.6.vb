@@ -8,10 +8,10 @@ Partial Module modMain
         Inherits Random
 
         ''' <summary>
-        ''' Each CryptoRandom owns one provider, and Generate creates a new CryptoRandom on every
-        ''' call.
+        ''' All CryptoRandom objects share one provider, so the new CryptoRandom of each Generate
+        ''' call opens no provider of its own.
         ''' </summary>
-        Private ReadOnly Rng As New RNGCryptoServiceProvider()
+        Private Shared ReadOnly Rng As New RNGCryptoServiceProvider()
 
         ''' <summary>
         ''' Random's Next(n) and Next(min, max) scale Sample() into their range for the small ranges
@@ -31,8 +31,9 @@ Partial Module modMain
 
     ''' <summary>
     ''' Builds one password from GenConfig, holding characters as ASCII codes in Integer arrays
-    ''' until the final join. Returns String.Empty when no group is included, when the length is 0,
-    ''' or when any exception is raised. Without mixing, the groups appear as a block of letters,
+    ''' until the final join. Returns String.Empty when no group is included, when the only group
+    ''' included has every character excluded, when the length is 0, or when any exception is
+    ''' raised. Without mixing, the groups appear as a block of letters,
     ''' then digits, then specials.
     ''' </summary>
     Friend Function Generate(ByVal GenConfig As clsGenSetup) As String
@@ -104,10 +105,10 @@ Partial Module modMain
                 'Get the length:
                 Dim Length As Integer
                 If .MinLength <> .MaxLength Then
-                    ' Next(min, max) never returns max, so Length falls in MinLength..MaxLength -
-                    ' 1; for example, 8 and 12 give 8 to 11. MinLength greater than MaxLength
-                    ' throws, and the Catch then returns an empty string.
-                    Length = Randomizer.Next(.MinLength, .MaxLength) 'Random password length
+                    ' Next(min, max) never returns max, so with MaxLength + 1 Length falls in
+                    ' MinLength..MaxLength; for example, 8 and 12 give 8 to 12. MinLength more
+                    ' than one above MaxLength throws, and the Catch then returns an empty string.
+                    Length = Randomizer.Next(.MinLength, .MaxLength + 1) 'Random password length
                 Else
                     ' Equal bounds skip the draw, and a length of 0 makes Result a zero-length
                     ' array, so the password is "".
@@ -485,10 +486,10 @@ Partial Module modMain
 
                 'Get the random letters array:
                 Dim ia, ib, RndPos, Prev As Integer
-                ' The pool and the draws are built only when the percentage is positive, some
-                ' letter of the active case is allowed, and a count was assigned. Otherwise
+                ' The pool and the draws are built only when some letter of the active case is
+                ' allowed and a count was assigned, whatever the percentage. Otherwise
                 ' RandomLetters stays Nothing.
-                If .LettersConfig.Percent > 0 AndAlso Not NeedLower AndAlso LettersCount > 0 Then 'letters are needed in some percent and upper or lower of them are needed
+                If Not NeedLower AndAlso LettersCount > 0 Then 'letters are needed and upper or lower of them are allowed
 
                     'First, remove the excluded letters from the randomizable letters array:
                     ia = -1
@@ -906,7 +907,7 @@ Partial Module modMain
                 End If
 
                 'Get the random digits array:
-                If .DigitsConfig.Percent > 0 AndAlso Not NeedDigits AndAlso DigitsCount > 0 Then 'digits are needed in some percent and some digits are needed
+                If Not NeedDigits AndAlso DigitsCount > 0 Then 'some digits are needed and allowed
 
                     'First remove the excluded digits from the randomizable digits array:
                     ia = -1
@@ -957,7 +958,7 @@ Partial Module modMain
                 End If
 
                 'Get the random specials array:
-                If .SpecialsConfig.Percent > 0 AndAlso Not NeedSpecials AndAlso SpecialsCount > 0 Then 'specials are needed in some percent and some specials are needed
+                If Not NeedSpecials AndAlso SpecialsCount > 0 Then 'some specials are needed and allowed
 
                     'First remove the excluded specials from the randomizable specials array:
                     ia = -1
@@ -1602,7 +1603,7 @@ Partial Module modMain
                             Dim x As Integer = LettersCount
 
                             ' In the letters-only case, Result is rebuilt only when RandomLetters
-                            ' was filled.
+                            ' was filled; otherwise it is Nothing, which gives "".
                             If x > 0 AndAlso Not RandomLetters Is Nothing AndAlso Not NeedLower Then 'we add the letters chars:
 
                                 'Reset the result array:
@@ -1616,6 +1617,8 @@ Partial Module modMain
                                     Result(ib) = RandomLetters(I)
                                 Next
 
+                            Else
+                                Result = Nothing
                             End If
                         End If
                     End If
@@ -1733,7 +1736,7 @@ Partial Module modMain
                         Dim x As Integer = DigitsCount
 
                         ' In the digits-only case, Result is rebuilt only when RandomDigits was
-                        ' filled.
+                        ' filled; otherwise it is Nothing, which gives "".
                         If x > 0 AndAlso Not RandomDigits Is Nothing AndAlso Not NeedDigits Then 'we add the digits chars:
 
                             'Reset the result array:
@@ -1747,6 +1750,8 @@ Partial Module modMain
                                 Result(ib) = RandomDigits(I)
                             Next
 
+                        Else
+                            Result = Nothing
                         End If
                     End If
                 ElseIf .IncludeSpecials Then 'we don't include letters; we don't include digits; we include specials
@@ -1754,7 +1759,7 @@ Partial Module modMain
                     Dim x As Integer = SpecialsCount
 
                     ' In the specials-only case, Result is rebuilt only when RandomSpecials was
-                    ' filled.
+                    ' filled; otherwise it is Nothing, which gives "".
                     If x > 0 AndAlso Not RandomSpecials Is Nothing AndAlso Not NeedSpecials Then 'we add the specials chars:
 
                         'Reset the result array:
@@ -1769,6 +1774,8 @@ Partial Module modMain
                             Result(ib) = RandomSpecials(I)
                         Next
 
+                    Else
+                        Result = Nothing
                     End If
                 Else 'no char types are included, so the password should be an empty string.
                     ' Nothing makes the join below skip, so the password is "".

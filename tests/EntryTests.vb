@@ -106,7 +106,7 @@ Module EntryTests
                                                  f.mnuEntryGenPwd.PerformClick()
                                                  f.mnuEntryGenName.PerformClick()
                                                  With GlobalPM.PasswordManager.PasswordList(0)
-                                                     Check(.Password.Length >= 8 AndAlso .Password.Length <= 11 AndAlso .Password = f.tbxLoginPassword.Text, "password generated")
+                                                     Check(.Password.Length >= 8 AndAlso .Password.Length <= 12 AndAlso .Password = f.tbxLoginPassword.Text, "password generated")
                                                      Check(.Password.Any(AddressOf Char.IsDigit) AndAlso .Password.Any(AddressOf Char.IsLetter), "letters and digits")
                                                      Check(.LoginName.Length >= 8 AndAlso .LoginName <> .Password AndAlso .ChangeHistory = "old", "login name generated, stored as typed")
                                                  End With
@@ -196,6 +196,21 @@ Module EntryTests
         File.WriteAllLines("field.spd", {sLines(0), sLines(1), sLines(2).Substring(0, iStart) & SPMTool.Encrypt("x", "", "other", sError) & sLines(2).Substring(iEnd)})
         Check(Not LoadPasswordManager("field.spd", New clsPasswordManager, bValid, PASSWORD), "a field that does not decrypt fails the load")
         Check(Not (Generate(pm.PasswordList(0).PwdGenSetup).Contains("0") OrElse Generate(pm.PasswordList(0).PwdGenSetup).Contains("O")), "excluded characters")
+    End Sub
+
+    Public Sub GenerateFillsEachIncludedGroupAtZeroPercent()
+        For Each sGroups As String In {"LDS", "LD", "L", "D", "S"}
+            Dim oSetup As New clsGenSetup With {.IncludeLetters = sGroups.Contains("L"), .IncludeDigits = sGroups.Contains("D"), .IncludeSpecials = sGroups.Contains("S")}
+            oSetup.LettersConfig.Percent = 0
+            oSetup.DigitsConfig.Percent = 0
+            Dim sText As String = Generate(oSetup)
+            Check(sText.Length >= 8 AndAlso sText.All(Function(c) c >= " "c) AndAlso sText.Any(AddressOf Char.IsLetter) = sGroups.Contains("L") AndAlso
+                  sText.Any(AddressOf Char.IsDigit) = sGroups.Contains("D") AndAlso sText.Any(Function(c) Not Char.IsLetterOrDigit(c)) = sGroups.Contains("S"), sGroups & " at 0 percent: " & sText)
+        Next
+        Dim sEveryChar As String() = Enumerable.Range(32, 95).Select(Function(i) ChrW(i).ToString()).ToArray()
+        For Each sGroup As String In {"L", "D", "S"}
+            Check(Generate(New clsGenSetup With {.IncludeLetters = sGroup = "L", .IncludeDigits = sGroup = "D", .IncludeSpecials = sGroup = "S", .ExcludeChars = sEveryChar}) = String.Empty, sGroup & " with every character excluded")
+        Next
     End Sub
 
     Public Sub CipherRefusesWrongKeyAndDamage()
