@@ -31,7 +31,7 @@ Partial Module modMain
             If IO.File.Exists(sFileName) Then
 
                 ' open SPM file
-                fs = New IO.FileStream(sFileName, IO.FileMode.Open)
+                fs = New IO.FileStream(sFileName, IO.FileMode.Open, IO.FileAccess.Read)
                 sr = New IO.StreamReader(fs)
 
                 ' first, make sure this is a known SPD format

@@ -123,10 +123,9 @@ Partial Module modMain
         ' The outer Try covers only opening the file and creating the reader. Once both exist, the
         ' inner Try handles every later failure and closes the streams itself.
         Try
-            ' FileMode.Open throws when the file does not exist. This two-argument FileStream
-            ' constructor also asks for read/write access, so a missing or read-only file ends in
-            ' the outer Catch and returns Nothing.
-            fsLoad = New FileStream(sFileName, FileMode.Open)
+            ' FileMode.Open throws when the file does not exist, so a missing file ends in the
+            ' outer Catch and returns Nothing. Read access is enough, so a read-only file opens.
+            fsLoad = New FileStream(sFileName, FileMode.Open, FileAccess.Read)
             srLoad = New StreamReader(fsLoad)
             Try
                 'Read the XMLData into a string

@@ -126,7 +126,7 @@ Partial Module modMain
             oPMTemp = New clsPasswordManager
 
             If File.Exists(sFileName) = True Then
-                fConfig = New FileStream(sFileName, FileMode.Open)
+                fConfig = New FileStream(sFileName, FileMode.Open, FileAccess.Read)
                 sReader = New StreamReader(fConfig)
 
                 ' A file under 360 bytes is handled like a file without hints, so it goes down the
