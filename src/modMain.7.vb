@@ -456,7 +456,7 @@ Partial Module modMain
     '     |--DateModified - Required, datetime variable - date and time file was last modified
     '     |--DateLastAccess - Required, datetime variable - date and time file was last accessed
     '*Returns: True if successful, False if an error is encountered
-    Friend Function GetFileDateTime(ByVal sFileName As String, ByRef DateCreated As Date, ByVal DateModified As Date, ByVal DateLastAccess As Date) As Boolean
+    Friend Function GetFileDateTime(ByVal sFileName As String, ByRef DateCreated As Date, ByRef DateModified As Date, ByRef DateLastAccess As Date) As Boolean
         Dim sKey As String
         Dim sDaylightSavings As String
         Dim bDaylightSavings As Boolean '-- System on daylight savings time.
@@ -467,7 +467,7 @@ Partial Module modMain
             If File.Exists(sFileName) = True Then
                 ' File.Exists returns False for a missing path, for a directory, and for a path
                 ' the caller cannot access. Each of these gives a False result without touching
-                ' the ByRef argument.
+                ' the ByRef arguments.
                 fi = New FileInfo(sFileName)
 
                 '-- get new timezone object
@@ -519,7 +519,7 @@ Partial Module modMain
                     '-- never affected by daylight savings time under any compatible Microsoft
                     '-- Windows platform (e.g. WIN 98-Win2k). 
                     If bDaylightAvailable = True Then
-                        dTemp = dTemp.AddHours(-1 / 24)
+                        dTemp = dTemp.AddHours(-1)
                     End If
                 End If
                 ' DateCreated is assigned before the other two timestamps are read. If a later
@@ -539,7 +539,7 @@ Partial Module modMain
                 ' any timestamp is read, so all three see the same decision.
                 If bDaylightSavings = True Then
                     If bDaylightAvailable = True Then
-                        dTemp = dTemp.AddHours(-1 / 24)
+                        dTemp = dTemp.AddHours(-1)
                     End If
                 End If
 
@@ -557,7 +557,7 @@ Partial Module modMain
                     '-- Windows platform (e.g. WIN 98-Win2k). 
 
                     If bDaylightAvailable = True Then
-                        dTemp = dTemp.AddHours(-1 / 24)
+                        dTemp = dTemp.AddHours(-1)
                     End If
                 End If
                 ' This is the final timestamp. The function returns True only after all three have
