@@ -451,6 +451,7 @@ Partial Module modMain
             '   End of unit shutdown
             '-------------------------------------------------------------------------------
         Catch ex As Exception
+            MsgWin(ex.Message, String.Empty, 0, 1)
         End Try
 
     End Sub
@@ -618,6 +619,8 @@ Partial Module modMain
                             Else
                                 Return False
                             End If
+                        Else
+                            Return False
                         End If
                     Else
                         ' File does not exist, save file without checking.
@@ -652,6 +655,7 @@ Partial Module modMain
             End Select
         Catch ex As Exception
             '   exception occured
+            If fdLoad IsNot Nothing Then fdLoad.Close()
         End Try
         ' This is reached after any exception in the body. The result is False, and iError keeps
         ' the value it had when the exception was raised.
