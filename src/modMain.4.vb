@@ -21,9 +21,9 @@ Partial Module modMain
 
         ' Rebuilds a clsPasswordManager from the vault file at sFileName. It returns Nothing when
         ' the file cannot be opened, is empty or blank, lacks the outer begin or end tag, when a
-        ' field does not decrypt, or when any exception is raised while the text is parsed. It never returns a partly filled
-        ' object. GVar.Pwd and GVar.HomeSite are read for every decrypted field, so both must be
-        ' set before this is called.
+        ' field does not decrypt, or when any exception is raised while the text is parsed. It
+        ' never returns a partly filled object. GVar.Pwd and GVar.HomeSite are read for every
+        ' decrypted field, so both must be set before this is called.
         Dim sLoadFile As String
         Dim bLeave, bLeaveExcChars As Boolean
         Dim iPos, iStartPos, iEndPos As Integer
@@ -951,8 +951,7 @@ Partial Module modMain
                                                                     sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
                                                                     ' The stored password uses the same two-layer
                                                                     ' decryption as the other text fields. A value that
-                                                                    ' fails to decrypt is still assigned whatever
-                                                                    ' Decrypt returns.
+                                                                    ' fails to decrypt fails the whole load.
                                                                     oSPM.PasswordList(iCnt).Password = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
                                                                     If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPasswordEnd.Length

@@ -33,8 +33,8 @@ Partial Module modMain
     ''' Builds one password from GenConfig, holding characters as ASCII codes in Integer arrays
     ''' until the final join. Returns String.Empty when no group is included, when the only group
     ''' included has every character excluded, when the length is 0, or when any exception is
-    ''' raised. Without mixing, the groups appear as a block of letters,
-    ''' then digits, then specials.
+    ''' raised. Without mixing, the groups appear as a block of letters, then digits, then
+    ''' specials.
     ''' </summary>
     Friend Function Generate(ByVal GenConfig As clsGenSetup) As String
 
