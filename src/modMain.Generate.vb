@@ -51,7 +51,7 @@ Partial Module modMain
             'We need to build 6 arrays.
             '1st array, the upper letters.
             '2nd array, the lower letters.
-            '3rd array, the vocals.
+            '3rd array, the vowels.
             '4th array, the digits.
             '5th array, the specials.
             '6th array, the excludes.
@@ -59,8 +59,8 @@ Partial Module modMain
             With GenConfig 'we need a shorter variable name.
 
                 'Build the letters array:
-                '1. save vocals.
-                Dim Vocals() As Integer = {65, 69, 73, 79, 85, 97, 101, 105, 111, 117}
+                '1. save vowels.
+                Dim Vowels() As Integer = {65, 69, 73, 79, 85, 97, 101, 105, 111, 117}
 
                 '2. Save the letters array.
                 Dim I As Integer
@@ -121,10 +121,10 @@ Partial Module modMain
                 'Build the excludes array:
                 Dim Excludes() As Integer
 
-                ' Each Need flag stays False, the Boolean default, unless exclusions exist. It
+                ' Each Excluded flag stays False, the Boolean default, unless exclusions exist. It
                 ' becomes True only when every character of that group, in the active case, is
                 ' excluded. A True flag zeroes the group's count and skips building its array.
-                Dim NeedUpper, NeedLower, NeedDigits, NeedSpecials As Boolean
+                Dim VowelsExcluded, LettersExcluded, DigitsExcluded, SpecialsExcluded As Boolean
 
                 Dim ExcludesCount As Integer = 0 'we get the exclude count
                 If Not .ExcludeChars Is Nothing Then
@@ -163,75 +163,75 @@ Partial Module modMain
 
                     ' Both case flags set, or both cleared, mean mixed case, so all ten vowels and
                     ' all 52 letters are tested; otherwise only the chosen case's half is tested.
-                    If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all vocals are needed
-                        ' NeedUpper ends True only if every vowel of the active case is excluded;
+                    If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all vowels are needed
+                        ' VowelsExcluded ends True only if every vowel of the active case is excluded;
                         ' the first vowel not found clears it.
-                        NeedUpper = True
+                        VowelsExcluded = True
                         For I = 0 To 9 '10
-                            If Array.BinarySearch(Excludes, Vocals(I)) < 0 Then 'vocals is not found, so it is not excluded.
-                                NeedUpper = False
+                            If Array.BinarySearch(Excludes, Vowels(I)) < 0 Then 'vowels is not found, so it is not excluded.
+                                VowelsExcluded = False
                                 Exit For
                             End If
                         Next
 
-                        ' NeedLower ends True only if every letter of the active case is excluded,
+                        ' LettersExcluded ends True only if every letter of the active case is excluded,
                         ' which leaves no letter to draw.
-                        NeedLower = True
+                        LettersExcluded = True
                         For I = 0 To 51 '52
                             If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'letter is not found, so it is not excluded.
-                                NeedLower = False
+                                LettersExcluded = False
                                 Exit For
                             End If
                         Next
-                    ElseIf .UseUpperCase Then 'only uppercase vocals are needed
-                        NeedUpper = True
+                    ElseIf .UseUpperCase Then 'only uppercase vowels are needed
+                        VowelsExcluded = True
                         For I = 0 To 4 '5
-                            If Array.BinarySearch(Excludes, Vocals(I)) < 0 Then 'vocals is not found, so it is not excluded.
-                                NeedUpper = False
+                            If Array.BinarySearch(Excludes, Vowels(I)) < 0 Then 'vowels is not found, so it is not excluded.
+                                VowelsExcluded = False
                                 Exit For
                             End If
                         Next
 
-                        NeedLower = True
+                        LettersExcluded = True
                         For I = 0 To 25 '26
                             If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'letter is not found, so it is not excluded.
-                                NeedLower = False
+                                LettersExcluded = False
                                 Exit For
                             End If
                         Next
-                    Else 'only lowercase vocals are needed
-                        NeedUpper = True
-                        ' Vocals indices 5..9 are the lowercase vowels, matching Letters 26..51.
+                    Else 'only lowercase vowels are needed
+                        VowelsExcluded = True
+                        ' Vowels indices 5..9 are the lowercase vowels, matching Letters 26..51.
                         For I = 5 To 9 '5
-                            If Array.BinarySearch(Excludes, Vocals(I)) < 0 Then 'vocals is not found, so it is not excluded.
-                                NeedUpper = False
+                            If Array.BinarySearch(Excludes, Vowels(I)) < 0 Then 'vowels is not found, so it is not excluded.
+                                VowelsExcluded = False
                                 Exit For
                             End If
                         Next
 
-                        NeedLower = True
+                        LettersExcluded = True
                         For I = 26 To 51 '26
                             If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'letter is not found, so it is not excluded.
-                                NeedLower = False
+                                LettersExcluded = False
                                 Exit For
                             End If
                         Next
                     End If
 
-                    ' NeedDigits ends True only when all 10 digits are excluded.
-                    NeedDigits = True
+                    ' DigitsExcluded ends True only when all 10 digits are excluded.
+                    DigitsExcluded = True
                     For I = 0 To 9 '10
                         If Array.BinarySearch(Excludes, Digits(I)) < 0 Then 'digit is not found, so it is not excluded.
-                            NeedDigits = False
+                            DigitsExcluded = False
                             Exit For
                         End If
                     Next
 
-                    ' NeedSpecials ends True only when all 33 specials are excluded.
-                    NeedSpecials = True
+                    ' SpecialsExcluded ends True only when all 33 specials are excluded.
+                    SpecialsExcluded = True
                     For I = 0 To 32 '33
                         If Array.BinarySearch(Excludes, Specials(I)) < 0 Then 'special is not found, so it is not excluded.
-                            NeedSpecials = False
+                            SpecialsExcluded = False
                             Exit For
                         End If
                     Next
@@ -239,7 +239,7 @@ Partial Module modMain
 
                 'We are getting the letters count:
                 Dim LettersCount As Integer
-                If .LettersConfig.Percent > 0 AndAlso Not NeedLower Then 'letters are needed in some percent
+                If .LettersConfig.Percent > 0 AndAlso Not LettersExcluded Then 'letters are needed in some percent
                     ' Length / 100 is floating division and CInt rounds to the nearest integer.
                     ' For example, Length 12 at 30 percent gives 3.6, so 4 letters. The count
                     ' stays 0 when every letter of the active case is excluded, even with a
@@ -251,7 +251,7 @@ Partial Module modMain
 
                 'Get the digits count:
                 Dim DigitsCount As Integer
-                If .DigitsConfig.Percent > 0 AndAlso Not NeedDigits Then 'digits are needed in some percent
+                If .DigitsConfig.Percent > 0 AndAlso Not DigitsExcluded Then 'digits are needed in some percent
                     ' Digits are rounded the same way: Length 12 at 30 percent gives 4 digits.
                     DigitsCount = CInt(Length / 100 * .DigitsConfig.Percent) 'we get digits percentage of length
                 Else 'digits are not needed
@@ -260,7 +260,7 @@ Partial Module modMain
 
                 'Get the specials count:
                 Dim SpecialsCount As Integer
-                If .SpecialsConfig.Percent > 0 AndAlso Not NeedSpecials Then 'specials are needed in some percent
+                If .SpecialsConfig.Percent > 0 AndAlso Not SpecialsExcluded Then 'specials are needed in some percent
                     ' Specials are rounded the same way, and the three rounded counts need not add
                     ' up to Length.
                     SpecialsCount = CInt(Length / 100 * .SpecialsConfig.Percent) 'we get specials percentage of length
@@ -315,7 +315,7 @@ Partial Module modMain
                                 ' When every count is 0, Length is split evenly and the remainder
                                 ' goes to letters. For example, Length 10 gives 3, 3 and 3, then
                                 ' letters 4. This split does not consult the percentages or the
-                                ' Need flags.
+                                ' Excluded flags.
                                 DigitsCount = Length \ 3
                                 SpecialsCount = Length \ 3
 
@@ -489,14 +489,14 @@ Partial Module modMain
                 ' The pool and the draws are built only when some letter of the active case is
                 ' allowed and a count was assigned, whatever the percentage. Otherwise
                 ' RandomLetters stays Nothing.
-                If Not NeedLower AndAlso LettersCount > 0 Then 'letters are needed and upper or lower of them are allowed
+                If Not LettersExcluded AndAlso LettersCount > 0 Then 'letters are needed and upper or lower of them are allowed
 
                     'First, remove the excluded letters from the randomizable letters array:
                     ia = -1
                     ' TotalLetters collects the allowed letters of the active case in Letters
-                    ' order, so it is ascending. Because NeedLower is False here, it holds at
+                    ' order, so it is ascending. Because LettersExcluded is False here, it holds at
                     ' least one entry.
-                    If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all vocals are needed
+                    If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all letters are needed
                         For I = 0 To Letters.Length - 1
                             If ExcludesCount > 0 Then 'the excludes array is typed:
                                 If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'the Excludes array does not have the letter
@@ -510,7 +510,7 @@ Partial Module modMain
                                 TotalLetters(ia) = Letters(I)
                             End If
                         Next
-                    ElseIf .UseUpperCase Then 'only uppercase vocals are needed
+                    ElseIf .UseUpperCase Then 'only uppercase letters are needed
                         For I = 0 To 25 '26
                             If ExcludesCount > 0 Then 'the excludes array is typed:
                                 If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'the Excludes array does not have the letter
@@ -525,7 +525,7 @@ Partial Module modMain
                             End If
                         Next
 
-                    ElseIf .UseLowerCase Then 'only lowercase vocals are needed
+                    ElseIf .UseLowerCase Then 'only lowercase letters are needed
                         For I = 26 To 51 '26
                             If ExcludesCount > 0 Then 'the excludes array is typed:
                                 If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'the Excludes array does not have the letter
@@ -546,7 +546,7 @@ Partial Module modMain
                         ReDim RandomLetters(LettersCount - 1)
 
                         'Then we fill the storage array with the random chars:
-                        Dim LetterChar, VocalIndex As Integer
+                        Dim LetterChar, VowelIndex As Integer
                         Dim AllowedChar As Boolean
                         ' Prev starts at 0, which matches no letter or vowel code, so the first
                         ' draw never counts as a repeat.
@@ -559,7 +559,7 @@ Partial Module modMain
                             AllowedChar = True 'False = we can not pass the next char check, True = we can pass the char next check.
 
                             'Get the next char:
-                            If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all vocals are needed
+                            If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all letters are needed
 
                                 'we need to randomize from the whole array
                                 If TotalLetters.Length > 1 Then
@@ -586,7 +586,7 @@ Partial Module modMain
                                 'we select the next random char from this index:
                                 LetterChar = Letters(ib)
 
-                                'first, we check if LetterChar is a vocal:
+                                'first, we check if LetterChar is a vowel:
                                 If TotalLetters.Length > 1 Then
                                     Select Case LetterChar
                                         Case 65, 69, 73, 79, 85, 97, 101, 105, 111, 117
@@ -600,117 +600,117 @@ Partial Module modMain
                                             ' vowel, but it can still be excluded; the exclude
                                             ' check further down then rejects it and the loop
                                             ' draws again.
-                                            If Not NeedUpper Then 'the vocals can cause confusions
-                                                'we will check what vocal it is, and can we use it in the password:
+                                            If Not VowelsExcluded Then 'the vowels can cause confusions
+                                                'we will check what vowel it is, and can we use it in the password:
                                                 If LetterChar = 65 OrElse LetterChar = 97 Then ' the char type is [Aa]
                                                     If Prev = 65 OrElse Prev = 97 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
                                                         If Prev = 97 Then
-                                                            VocalIndex += 5 '1..3 to 6..8
+                                                            VowelIndex += 5 '1..3 to 6..8
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 69 OrElse LetterChar = 101 Then ' the char type is [Ee]
                                                     If Prev = 69 OrElse Prev = 101 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
                                                         If Prev = 69 Then
-                                                            VocalIndex += 1 '1..3 to 2..4
-                                                            If VocalIndex > 4 Then
-                                                                VocalIndex -= 5
+                                                            VowelIndex += 1 '1..3 to 2..4
+                                                            If VowelIndex > 4 Then
+                                                                VowelIndex -= 5
                                                             End If
                                                         Else 'Prev = 101
-                                                            VocalIndex += 6 '1..3 to 7..9
-                                                            If VocalIndex > 9 Then
-                                                                VocalIndex -= 5
+                                                            VowelIndex += 6 '1..3 to 7..9
+                                                            If VowelIndex > 9 Then
+                                                                VowelIndex -= 5
                                                             End If
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 73 OrElse LetterChar = 105 Then ' the char type is [Ii]
                                                     If Prev = 73 OrElse Prev = 105 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
                                                         If Prev = 73 Then
                                                             ' After 'I' the index 3..5 wraps 5 to 0, giving O, U
                                                             ' or A.
-                                                            VocalIndex += 2 '1..3 to 3..5
-                                                            If VocalIndex > 4 Then
-                                                                VocalIndex -= 5 '5..5 to 0..0
+                                                            VowelIndex += 2 '1..3 to 3..5
+                                                            If VowelIndex > 4 Then
+                                                                VowelIndex -= 5 '5..5 to 0..0
                                                             End If
                                                         Else 'Prev = 105
-                                                            VocalIndex += 7 '1..3 to 8..10
-                                                            If VocalIndex > 9 Then
-                                                                VocalIndex -= 5 '10..10 to 5..5
+                                                            VowelIndex += 7 '1..3 to 8..10
+                                                            If VowelIndex > 9 Then
+                                                                VowelIndex -= 5 '10..10 to 5..5
                                                             End If
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 79 OrElse LetterChar = 111 Then ' the char type is [Oo]
                                                     If Prev = 79 OrElse Prev = 111 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
                                                         If Prev = 79 Then
                                                             ' After 'O' the index 4..6 becomes 4, 0 or 1, giving
                                                             ' U, A or E.
-                                                            VocalIndex += 3 '1..3 to 4..6
-                                                            If VocalIndex > 4 Then
-                                                                VocalIndex -= 5 '5..6 to 0..1
+                                                            VowelIndex += 3 '1..3 to 4..6
+                                                            If VowelIndex > 4 Then
+                                                                VowelIndex -= 5 '5..6 to 0..1
                                                             End If
                                                         Else 'Prev = 111
-                                                            VocalIndex += 8 '1..3 to 9..11
-                                                            If VocalIndex > 9 Then
-                                                                VocalIndex -= 5 '10..11 to 5..6
+                                                            VowelIndex += 8 '1..3 to 9..11
+                                                            If VowelIndex > 9 Then
+                                                                VowelIndex -= 5 '10..11 to 5..6
                                                             End If
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 Else 'the char type is [Uu]
                                                     If (Prev = 85) OrElse (Prev = 117) Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
                                                         If Prev = 85 Then
                                                             ' After 'U' the index 5..7 becomes 0..2, giving A, E
                                                             ' or I.
-                                                            VocalIndex += 4 '1..3 to 5..7
-                                                            If VocalIndex > 4 Then
-                                                                VocalIndex -= 5 '5..7 to 0..2
+                                                            VowelIndex += 4 '1..3 to 5..7
+                                                            If VowelIndex > 4 Then
+                                                                VowelIndex -= 5 '5..7 to 0..2
                                                             End If
                                                         Else 'Prev = 117
-                                                            VocalIndex += 9 '1..3 to 10..12
-                                                            If VocalIndex > 9 Then
-                                                                VocalIndex -= 5 '10..12 to 5..7
+                                                            VowelIndex += 9 '1..3 to 10..12
+                                                            If VowelIndex > 9 Then
+                                                                VowelIndex -= 5 '10..12 to 5..7
                                                             End If
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 End If
-                                            Else 'all vocals are excluded
+                                            Else 'all vowels are excluded
                                                 ' Every vowel of the active case is excluded, so a
                                                 ' drawn vowel is rejected and the loop draws again
                                                 ' without advancing I.
                                                 AllowedChar = False
                                             End If
-                                        Case Else 'the char is not a vocal
+                                        Case Else 'the char is not a vowel
                                             ' A repeated consonant is replaced by a random vowel
                                             ' only while some vowel is allowed; when every vowel
                                             ' is excluded the repeat is kept. The replacement
                                             ' vowel is not compared with Prev again, but it still
                                             ' passes through the exclude check below.
-                                            If Not NeedUpper Then
+                                            If Not VowelsExcluded Then
                                                 If LetterChar >= 97 Then 'the char is lowercase
                                                     'that means that the previous letter must not be the same as the next normal letter or uppercase letter:
                                                     If LetterChar = Prev OrElse LetterChar = (Prev - 32) Then
                                                         'randomize:
-                                                        LetterChar = Vocals(Randomizer.Next(10))
+                                                        LetterChar = Vowels(Randomizer.Next(10))
                                                     End If
                                                 Else 'the char is uppercase
                                                     'that means that the previous letter must not be the same as the next normal letter or lowercase letter:
                                                     If LetterChar = Prev OrElse LetterChar = (Prev + 32) Then
                                                         'randomize:
-                                                        LetterChar = Vocals(Randomizer.Next(10))
+                                                        LetterChar = Vowels(Randomizer.Next(10))
                                                     End If
                                                 End If
                                             End If
                                     End Select
                                 End If
-                            ElseIf .UseUpperCase Then 'only uppercase vocals are needed
+                            ElseIf .UseUpperCase Then 'only uppercase letters are needed
                                 'we need to randomize from the uppercase letters part of the array
                                 If TotalLetters.Length > 1 Then
 
@@ -730,68 +730,68 @@ Partial Module modMain
                                 'we select the next random char from this index:
                                 LetterChar = Letters(ib)
 
-                                'first, we check if LetterChar is a vocal:
+                                'first, we check if LetterChar is a vowel:
                                 If TotalLetters.Length > 1 Then
                                     Select Case LetterChar
                                         Case 65, 69, 73, 79, 85
-                                            If Not NeedUpper Then 'the vocals can cause confusions
-                                                'we will check what vocal it is, and can we use it in the password:
+                                            If Not VowelsExcluded Then 'the vowels can cause confusions
+                                                'we will check what vowel it is, and can we use it in the password:
                                                 If LetterChar = 65 Then ' the char type is [A]
                                                     If Prev = 65 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 69 Then ' the char type is [E]
                                                     If Prev = 69 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 1 '1..3 to 2..4
-                                                        If VocalIndex > 4 Then
-                                                            VocalIndex -= 5
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 1 '1..3 to 2..4
+                                                        If VowelIndex > 4 Then
+                                                            VowelIndex -= 5
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 73 Then ' the char type is [I]
                                                     If Prev = 73 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 2 '1..3 to 3..5
-                                                        If VocalIndex > 4 Then
-                                                            VocalIndex -= 5 '5..5 to 0..0
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 2 '1..3 to 3..5
+                                                        If VowelIndex > 4 Then
+                                                            VowelIndex -= 5 '5..5 to 0..0
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 79 Then ' the char type is [O]
                                                     If Prev = 79 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 3 '1..3 to 4..6
-                                                        If VocalIndex > 4 Then
-                                                            VocalIndex -= 5 '5..6 to 0..1
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 3 '1..3 to 4..6
+                                                        If VowelIndex > 4 Then
+                                                            VowelIndex -= 5 '5..6 to 0..1
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 Else 'the char type is [U]
                                                     If (Prev = 85) Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 4 '1..3 to 5..7
-                                                        If VocalIndex > 4 Then
-                                                            VocalIndex -= 5 '5..7 to 0..2
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 4 '1..3 to 5..7
+                                                        If VowelIndex > 4 Then
+                                                            VowelIndex -= 5 '5..7 to 0..2
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 End If
-                                            Else 'all vocals are excluded
+                                            Else 'all vowels are excluded
                                                 AllowedChar = False
                                             End If
-                                        Case Else 'the char is not a vocal
-                                            If Not NeedUpper Then
+                                        Case Else 'the char is not a vowel
+                                            If Not VowelsExcluded Then
                                                 If LetterChar = Prev Then 'The same char from reference can not be on the next position:
-                                                    ' Vocals 0..4 are the uppercase vowels, so the
+                                                    ' Vowels 0..4 are the uppercase vowels, so the
                                                     ' replacement keeps the uppercase-only rule.
-                                                    LetterChar = Vocals(Randomizer.Next(5))
+                                                    LetterChar = Vowels(Randomizer.Next(5))
                                                 End If
                                             End If
                                     End Select
                                 End If
-                            Else 'only lowercase vocals are needed
+                            Else 'only lowercase letters are needed
                                 'we need to randomize from the lowercase letters part of the array
                                 If TotalLetters.Length > 1 Then
 
@@ -812,68 +812,68 @@ Partial Module modMain
                                 'we select the next random char from this index:
                                 LetterChar = Letters(ib)
 
-                                'first, we check if LetterChar is a vocal:
+                                'first, we check if LetterChar is a vowel:
                                 If TotalLetters.Length > 1 Then
                                     Select Case LetterChar
                                         Case 97, 101, 105, 111, 117
-                                            If Not NeedUpper Then 'the vocals can cause confusions
-                                                'we will check what vocal it is, and can we use it in the password:
+                                            If Not VowelsExcluded Then 'the vowels can cause confusions
+                                                'we will check what vowel it is, and can we use it in the password:
                                                 If LetterChar = 97 Then ' the char type is [a]
                                                     If Prev = 97 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 5
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 5
                                                         ' After 'a' the index 6..8 gives e, i or o, so no
                                                         ' wrap is needed.
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 101 Then ' the char type is [e]
                                                     If Prev = 101 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 6
-                                                        If VocalIndex > 9 Then
-                                                            VocalIndex -= 5
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 6
+                                                        If VowelIndex > 9 Then
+                                                            VowelIndex -= 5
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 105 Then ' the char type is [i]
                                                     If Prev = 105 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 7
-                                                        If VocalIndex > 9 Then
-                                                            VocalIndex -= 5
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 7
+                                                        If VowelIndex > 9 Then
+                                                            VowelIndex -= 5
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 ElseIf LetterChar = 111 Then ' the char type is [o]
                                                     If Prev = 111 Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 8
-                                                        If VocalIndex > 9 Then
-                                                            VocalIndex -= 5
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 8
+                                                        If VowelIndex > 9 Then
+                                                            VowelIndex -= 5
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 Else 'the char type is [u]
                                                     If (Prev = 117) Then 'the previous char is of this type
-                                                        VocalIndex = Randomizer.Next(1, 4) 'from 1 to 3 
-                                                        VocalIndex += 9
-                                                        If VocalIndex > 9 Then
-                                                            VocalIndex -= 5
+                                                        VowelIndex = Randomizer.Next(1, 4) 'from 1 to 3 
+                                                        VowelIndex += 9
+                                                        If VowelIndex > 9 Then
+                                                            VowelIndex -= 5
                                                         End If
-                                                        LetterChar = Vocals(VocalIndex)
+                                                        LetterChar = Vowels(VowelIndex)
                                                     End If
                                                 End If
-                                            Else 'all vocals are excluded
+                                            Else 'all vowels are excluded
                                                 AllowedChar = False
                                             End If
-                                        Case Else 'the char is not a vocal
+                                        Case Else 'the char is not a vowel
                                             'that means that the next letter must not be the same as the referred char
                                             If LetterChar = Prev Then
                                                 ' Unlike the other cases, this replacement is not
-                                                ' gated on NeedUpper. If every lowercase vowel is
+                                                ' gated on VowelsExcluded. If every lowercase vowel is
                                                 ' excluded, the check below rejects the replacement
                                                 ' and the loop draws again.
-                                                LetterChar = Vocals(Randomizer.Next(5, 10))
+                                                LetterChar = Vowels(Randomizer.Next(5, 10))
                                             End If
                                     End Select
                                 End If
@@ -907,13 +907,13 @@ Partial Module modMain
                 End If
 
                 'Get the random digits array:
-                If Not NeedDigits AndAlso DigitsCount > 0 Then 'some digits are needed and allowed
+                If Not DigitsExcluded AndAlso DigitsCount > 0 Then 'some digits are needed and allowed
 
                     'First remove the excluded digits from the randomizable digits array:
                     ia = -1
                     ' TotalLetters is reused as the digit pool. ia restarts at -1, so the first
                     ' ReDim Preserve shrinks the array to one element, and the array ends up
-                    ' holding exactly the allowed digits. NeedDigits being False guarantees there
+                    ' holding exactly the allowed digits. DigitsExcluded being False guarantees there
                     ' is at least one.
                     For I = 0 To Digits.Length - 1 '10
 
@@ -958,12 +958,12 @@ Partial Module modMain
                 End If
 
                 'Get the random specials array:
-                If Not NeedSpecials AndAlso SpecialsCount > 0 Then 'some specials are needed and allowed
+                If Not SpecialsExcluded AndAlso SpecialsCount > 0 Then 'some specials are needed and allowed
 
                     'First remove the excluded specials from the randomizable specials array:
                     ia = -1
                     ' The specials pool reuses TotalLetters the same way; it ends with exactly the
-                    ' allowed specials, at least one because NeedSpecials is False.
+                    ' allowed specials, at least one because SpecialsExcluded is False.
                     For I = 0 To Specials.Length - 1 '33
                         If ExcludesCount > 0 Then 'the excludes array is typed:
                             If Array.BinarySearch(Excludes, Specials(I)) < 0 Then 'the Excludes array does not have the special
@@ -1056,85 +1056,85 @@ Partial Module modMain
 
                                     ' At least two groups must have characters to interleave; with
                                     ' only one, the Else branch concatenates.
-                                    If (LettersCount > 0 AndAlso Not NeedLower AndAlso DigitsCount > 0 AndAlso Not NeedDigits) _
-                                    OrElse (LettersCount > 0 AndAlso Not NeedLower AndAlso SpecialsCount > 0 AndAlso Not NeedSpecials) _
-                                    OrElse (DigitsCount > 0 AndAlso Not NeedDigits AndAlso SpecialsCount > 0 AndAlso Not NeedSpecials) Then
+                                    If (LettersCount > 0 AndAlso Not LettersExcluded AndAlso DigitsCount > 0 AndAlso Not DigitsExcluded) _
+                                    OrElse (LettersCount > 0 AndAlso Not LettersExcluded AndAlso SpecialsCount > 0 AndAlso Not SpecialsExcluded) _
+                                    OrElse (DigitsCount > 0 AndAlso Not DigitsExcluded AndAlso SpecialsCount > 0 AndAlso Not SpecialsExcluded) Then
 
-                                        Dim lName As Integer
-                                        If LettersCount > 0 AndAlso Not NeedLower Then
+                                        Dim LettersMixed As Integer
+                                        If LettersCount > 0 AndAlso Not LettersExcluded Then
                                             ' MixLevel is the percentage of each group that joins
                                             ' the mixed section, at least 1 char per non-empty
                                             ' group. For example, 6 letters at MixLevel 50 give 3.
-                                            ' The mixed letters are the last lName of
+                                            ' The mixed letters are the last LettersMixed of
                                             ' RandomLetters, while the mixed digits and specials
-                                            ' are the first dName and sName of theirs.
-                                            lName = CInt(LettersCount / 100 * .MixLevel)
-                                            If lName = 0 Then lName = 1
+                                            ' are the first DigitsMixed and SpecialsMixed of theirs.
+                                            LettersMixed = CInt(LettersCount / 100 * .MixLevel)
+                                            If LettersMixed = 0 Then LettersMixed = 1
                                         Else
-                                            lName = 0
+                                            LettersMixed = 0
                                         End If
 
-                                        Dim dName As Integer
-                                        If DigitsCount > 0 AndAlso Not NeedDigits Then
-                                            dName = CInt(DigitsCount / 100 * .MixLevel)
-                                            If dName = 0 Then dName = 1
+                                        Dim DigitsMixed As Integer
+                                        If DigitsCount > 0 AndAlso Not DigitsExcluded Then
+                                            DigitsMixed = CInt(DigitsCount / 100 * .MixLevel)
+                                            If DigitsMixed = 0 Then DigitsMixed = 1
                                         Else
-                                            dName = 0
+                                            DigitsMixed = 0
                                         End If
 
-                                        Dim sName As Integer
-                                        If SpecialsCount > 0 AndAlso Not NeedSpecials Then
-                                            sName = CInt(SpecialsCount / 100 * .MixLevel)
-                                            If sName = 0 Then sName = 1
+                                        Dim SpecialsMixed As Integer
+                                        If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
+                                            SpecialsMixed = CInt(SpecialsCount / 100 * .MixLevel)
+                                            If SpecialsMixed = 0 Then SpecialsMixed = 1
                                         Else
-                                            sName = 0
+                                            SpecialsMixed = 0
                                         End If
 
-                                        Dim GLD() As Integer
+                                        Dim Mixed() As Integer
 
-                                        If lName > 0 AndAlso dName > 0 Then 'we have both letters and digits mixable char
+                                        If LettersMixed > 0 AndAlso DigitsMixed > 0 Then 'we have both letters and digits mixable char
 
-                                            ReDim GLD(lName + dName - 1)
+                                            ReDim Mixed(LettersMixed + DigitsMixed - 1)
                                             K = -1
 
                                             ' The smaller group gets step 1 and the larger emits
                                             ' larger \ smaller chars per round, with digits before
-                                            ' letters. For example, lName 2 and dName 4 give D D L
+                                            ' letters. For example, LettersMixed 2 and DigitsMixed 4 give D D L
                                             ' D D L. The remainder of the integer division comes
-                                            ' out in the later rounds: lName 2 and dName 5 give D
+                                            ' out in the later rounds: LettersMixed 2 and DigitsMixed 5 give D
                                             ' D L D D L D.
-                                            If lName <= dName Then
+                                            If LettersMixed <= DigitsMixed Then
                                                 StepA = 1
-                                                StepB = dName \ lName
+                                                StepB = DigitsMixed \ LettersMixed
                                             Else
-                                                StepA = lName \ dName
+                                                StepA = LettersMixed \ DigitsMixed
                                                 StepB = 1
                                             End If
 
                                             ' IndexA starts one before the first mixed letter,
-                                            ' LettersCount - lName, because it is incremented
+                                            ' LettersCount - LettersMixed, because it is incremented
                                             ' before each use.
-                                            IndexA = LettersCount - lName - 1
+                                            IndexA = LettersCount - LettersMixed - 1
                                             IndexB = -1
 
-                                            ' lName + dName rounds are always enough. Each round
+                                            ' LettersMixed + DigitsMixed rounds are always enough. Each round
                                             ' emits at least one char from every group not yet
                                             ' used up, so every mixable char is placed once and K
-                                            ' ends at lName + dName - 1. Rounds after both groups
+                                            ' ends at LettersMixed + DigitsMixed - 1. Rounds after both groups
                                             ' run out emit nothing.
-                                            For I = 0 To (lName + dName - 1)
+                                            For I = 0 To (LettersMixed + DigitsMixed - 1)
                                                 For J = 0 To StepB - 1
                                                     IndexB += 1
-                                                    If IndexB < dName Then
+                                                    If IndexB < DigitsMixed Then
                                                         K += 1
-                                                        GLD(K) = RandomDigits(IndexB)
+                                                        Mixed(K) = RandomDigits(IndexB)
                                                     End If
                                                 Next
                                                 For J = 0 To StepA - 1
                                                     IndexA += 1
                                                     If IndexA < LettersCount Then
                                                         K += 1
-                                                        GLD(K) = RandomLetters(IndexA)
+                                                        Mixed(K) = RandomLetters(IndexA)
                                                     End If
                                                 Next
                                             Next
@@ -1142,118 +1142,118 @@ Partial Module modMain
                                             ' The letter-digit sequence is then interleaved with
                                             ' the specials by the same ratio rule, with specials
                                             ' first in each round. The result is copied back so
-                                            ' GLD holds all three mixed groups as one sequence.
-                                            If sName > 0 Then
+                                            ' Mixed holds all three mixed groups as one sequence.
+                                            If SpecialsMixed > 0 Then
 
-                                                If (lName + dName) <= sName Then
+                                                If (LettersMixed + DigitsMixed) <= SpecialsMixed Then
                                                     StepC = 1
-                                                    StepD = sName \ (lName + dName)
+                                                    StepD = SpecialsMixed \ (LettersMixed + DigitsMixed)
                                                 Else
-                                                    StepC = (lName + dName) \ sName
+                                                    StepC = (LettersMixed + DigitsMixed) \ SpecialsMixed
                                                     StepD = 1
                                                 End If
 
-                                                ' LDS is a separate buffer because GLD is still
+                                                ' MixedBuffer is a separate buffer because Mixed is still
                                                 ' being read while the combined sequence is written.
-                                                Dim LDS(lName + dName + sName - 1) As Integer
+                                                Dim MixedBuffer(LettersMixed + DigitsMixed + SpecialsMixed - 1) As Integer
                                                 K = -1
 
                                                 IndexC = -1
                                                 IndexD = -1
 
-                                                For I = 0 To (lName + dName + sName - 1)
+                                                For I = 0 To (LettersMixed + DigitsMixed + SpecialsMixed - 1)
 
                                                     For J = 0 To StepD - 1
                                                         IndexD += 1
-                                                        If IndexD < sName Then
+                                                        If IndexD < SpecialsMixed Then
                                                             K += 1
-                                                            LDS(K) = RandomSpecials(IndexD)
+                                                            MixedBuffer(K) = RandomSpecials(IndexD)
                                                         End If
                                                     Next
 
                                                     For J = 0 To StepC - 1
                                                         IndexC += 1
-                                                        If IndexC < (lName + dName) Then
+                                                        If IndexC < (LettersMixed + DigitsMixed) Then
                                                             K += 1
-                                                            LDS(K) = GLD(IndexC)
+                                                            MixedBuffer(K) = Mixed(IndexC)
                                                         End If
                                                     Next
                                                 Next
 
-                                                ' ReDim without Preserve drops GLD's old contents;
-                                                ' the loop below copies LDS over every element.
-                                                ReDim GLD(lName + dName + sName - 1)
+                                                ' ReDim without Preserve drops Mixed's old contents;
+                                                ' the loop below copies MixedBuffer over every element.
+                                                ReDim Mixed(LettersMixed + DigitsMixed + SpecialsMixed - 1)
 
-                                                For I = 0 To (lName + dName + sName - 1)
-                                                    GLD(I) = LDS(I)
+                                                For I = 0 To (LettersMixed + DigitsMixed + SpecialsMixed - 1)
+                                                    Mixed(I) = MixedBuffer(I)
                                                 Next
                                             End If
 
-                                        ElseIf lName > 0 AndAlso sName > 0 Then 'we don't have digits mixable char
+                                        ElseIf LettersMixed > 0 AndAlso SpecialsMixed > 0 Then 'we don't have digits mixable char
 
                                             ' With no mixable digits, specials lead each round and
                                             ' letters follow, by the same ratio rule.
-                                            ReDim GLD(lName + sName - 1)
+                                            ReDim Mixed(LettersMixed + SpecialsMixed - 1)
                                             K = -1
 
-                                            If lName <= sName Then
+                                            If LettersMixed <= SpecialsMixed Then
                                                 StepA = 1
-                                                StepD = sName \ lName
+                                                StepD = SpecialsMixed \ LettersMixed
                                             Else
-                                                StepA = lName \ sName
+                                                StepA = LettersMixed \ SpecialsMixed
                                                 StepD = 1
                                             End If
 
-                                            IndexA = LettersCount - lName - 1
+                                            IndexA = LettersCount - LettersMixed - 1
                                             IndexD = -1
 
-                                            For I = 0 To (lName + sName - 1)
+                                            For I = 0 To (LettersMixed + SpecialsMixed - 1)
                                                 For J = 0 To StepD - 1
                                                     IndexD += 1
-                                                    If IndexD < sName Then
+                                                    If IndexD < SpecialsMixed Then
                                                         K += 1
-                                                        GLD(K) = RandomSpecials(IndexD)
+                                                        Mixed(K) = RandomSpecials(IndexD)
                                                     End If
                                                 Next
                                                 For J = 0 To StepA - 1
                                                     IndexA += 1
                                                     If IndexA < LettersCount Then
                                                         K += 1
-                                                        GLD(K) = RandomLetters(IndexA)
+                                                        Mixed(K) = RandomLetters(IndexA)
                                                     End If
                                                 Next
                                             Next
-                                        ElseIf dName > 0 AndAlso sName > 0 Then 'we don't have letters mixable char
+                                        ElseIf DigitsMixed > 0 AndAlso SpecialsMixed > 0 Then 'we don't have letters mixable char
 
                                             ' With no mixable letters, specials lead each round
                                             ' and digits follow, by the same ratio rule.
-                                            ReDim GLD(dName + sName - 1)
+                                            ReDim Mixed(DigitsMixed + SpecialsMixed - 1)
                                             K = -1
 
-                                            If dName <= sName Then
+                                            If DigitsMixed <= SpecialsMixed Then
                                                 StepB = 1
-                                                StepD = sName \ dName
+                                                StepD = SpecialsMixed \ DigitsMixed
                                             Else
-                                                StepB = dName \ sName
+                                                StepB = DigitsMixed \ SpecialsMixed
                                                 StepD = 1
                                             End If
 
                                             IndexB = -1
                                             IndexD = -1
 
-                                            For I = 0 To (dName + sName - 1)
+                                            For I = 0 To (DigitsMixed + SpecialsMixed - 1)
                                                 For J = 0 To StepD - 1
                                                     IndexD += 1
-                                                    If IndexD < sName Then
+                                                    If IndexD < SpecialsMixed Then
                                                         K += 1
-                                                        GLD(K) = RandomSpecials(IndexD)
+                                                        Mixed(K) = RandomSpecials(IndexD)
                                                     End If
                                                 Next
                                                 For J = 0 To StepB - 1
                                                     IndexB += 1
-                                                    If IndexB < dName Then
+                                                    If IndexB < DigitsMixed Then
                                                         K += 1
-                                                        GLD(K) = RandomDigits(IndexB)
+                                                        Mixed(K) = RandomDigits(IndexB)
                                                     End If
                                                 Next
                                             Next
@@ -1263,55 +1263,55 @@ Partial Module modMain
                                         K = -1
 
                                         ' The three-group Result is laid out in this order: the
-                                        ' unmixed letters, then GLD's first lName + dName chars,
-                                        ' then the unmixed digits from index dName, then GLD's
-                                        ' last sName chars, then the unmixed specials from index
-                                        ' sName. K runs through GLD across those blocks, so GLD is
+                                        ' unmixed letters, then Mixed's first LettersMixed + DigitsMixed chars,
+                                        ' then the unmixed digits from index DigitsMixed, then Mixed's
+                                        ' last SpecialsMixed chars, then the unmixed specials from index
+                                        ' SpecialsMixed. K runs through Mixed across those blocks, so Mixed is
                                         ' emitted once and in order. The total is LettersCount +
                                         ' DigitsCount + SpecialsCount, which is x.
-                                        If LettersCount > 0 AndAlso (LettersCount - lName) > 0 Then
-                                            For I = 0 To LettersCount - lName - 1
+                                        If LettersCount > 0 AndAlso (LettersCount - LettersMixed) > 0 Then
+                                            For I = 0 To LettersCount - LettersMixed - 1
                                                 ib += 1
                                                 Result(ib) = RandomLetters(I)
                                             Next
                                         End If
 
-                                        If lName > 0 Then
-                                            For I = 0 To lName - 1
+                                        If LettersMixed > 0 Then
+                                            For I = 0 To LettersMixed - 1
                                                 K += 1
                                                 ib += 1
-                                                Result(ib) = GLD(K)
+                                                Result(ib) = Mixed(K)
                                             Next
                                         End If
 
-                                        If dName > 0 Then
-                                            For I = 0 To dName - 1
+                                        If DigitsMixed > 0 Then
+                                            For I = 0 To DigitsMixed - 1
                                                 K += 1
                                                 ib += 1
-                                                Result(ib) = GLD(K)
+                                                Result(ib) = Mixed(K)
                                             Next
                                         End If
 
                                         'we fill the un-mixable digits array:
-                                        If DigitsCount > 0 AndAlso (DigitsCount - dName) > 0 Then
-                                            For I = dName To DigitsCount - 1
+                                        If DigitsCount > 0 AndAlso (DigitsCount - DigitsMixed) > 0 Then
+                                            For I = DigitsMixed To DigitsCount - 1
                                                 ib += 1
                                                 Result(ib) = RandomDigits(I)
                                             Next
                                         End If
 
                                         'we fill the mixable specials array:
-                                        If sName > 0 Then
-                                            For I = 0 To sName - 1
+                                        If SpecialsMixed > 0 Then
+                                            For I = 0 To SpecialsMixed - 1
                                                 K += 1
                                                 ib += 1
-                                                Result(ib) = GLD(K)
+                                                Result(ib) = Mixed(K)
                                             Next
                                         End If
 
                                         'we fill the un-mixable specials array:
-                                        If SpecialsCount > 0 AndAlso (SpecialsCount - sName) > 0 Then
-                                            For I = sName To SpecialsCount - 1
+                                        If SpecialsCount > 0 AndAlso (SpecialsCount - SpecialsMixed) > 0 Then
+                                            For I = SpecialsMixed To SpecialsCount - 1
                                                 ib += 1
                                                 Result(ib) = RandomSpecials(I)
                                             Next
@@ -1319,21 +1319,21 @@ Partial Module modMain
                                     Else
 
                                         'we fill the Result array:
-                                        If LettersCount > 0 AndAlso Not NeedLower Then
+                                        If LettersCount > 0 AndAlso Not LettersExcluded Then
                                             For I = 0 To (LettersCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomLetters(I)
                                             Next
                                         End If
 
-                                        If DigitsCount > 0 AndAlso Not NeedDigits Then
+                                        If DigitsCount > 0 AndAlso Not DigitsExcluded Then
                                             For I = 0 To (DigitsCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomDigits(I)
                                             Next
                                         End If
 
-                                        If SpecialsCount > 0 AndAlso Not NeedSpecials Then
+                                        If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
                                             For I = 0 To (SpecialsCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomSpecials(I)
@@ -1348,21 +1348,21 @@ Partial Module modMain
                                     ib = -1
 
                                     'we fill the Result array:
-                                    If LettersCount > 0 AndAlso Not NeedLower Then
+                                    If LettersCount > 0 AndAlso Not LettersExcluded Then
                                         For I = 0 To (LettersCount - 1)
                                             ib += 1
                                             Result(ib) = RandomLetters(I)
                                         Next
                                     End If
 
-                                    If DigitsCount > 0 AndAlso Not NeedDigits Then
+                                    If DigitsCount > 0 AndAlso Not DigitsExcluded Then
                                         For I = 0 To (DigitsCount - 1)
                                             ib += 1
                                             Result(ib) = RandomDigits(I)
                                         Next
                                     End If
 
-                                    If SpecialsCount > 0 AndAlso Not NeedSpecials Then
+                                    If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
                                         For I = 0 To (SpecialsCount - 1)
                                             ib += 1
                                             Result(ib) = RandomSpecials(I)
@@ -1387,21 +1387,21 @@ Partial Module modMain
                                     'reset the counter for the Result array:
                                     ib = -1
 
-                                    If (LettersCount > 0 AndAlso Not NeedLower AndAlso DigitsCount > 0 AndAlso Not NeedDigits) Then
+                                    If (LettersCount > 0 AndAlso Not LettersExcluded AndAlso DigitsCount > 0 AndAlso Not DigitsExcluded) Then
 
-                                        ' Here 6 letters and 4 digits at MixLevel 50 give lName 3
-                                        ' and dName 2, both steps 1. Result becomes L0 L1 L2 D0 L3
+                                        ' Here 6 letters and 4 digits at MixLevel 50 give LettersMixed 3
+                                        ' and DigitsMixed 2, both steps 1. Result becomes L0 L1 L2 D0 L3
                                         ' D1 L4 L5 D2 D3: the fixed letters, the interleaved
                                         ' section (letters only once the mixed digits run out),
                                         ' then the remaining digits.
-                                        Dim lName As Integer = CInt(LettersCount / 100 * .MixLevel)
-                                        If lName = 0 Then lName = 1
+                                        Dim LettersMixed As Integer = CInt(LettersCount / 100 * .MixLevel)
+                                        If LettersMixed = 0 Then LettersMixed = 1
 
-                                        Dim dName As Integer = CInt(DigitsCount / 100 * .MixLevel)
-                                        If dName = 0 Then dName = 1
+                                        Dim DigitsMixed As Integer = CInt(DigitsCount / 100 * .MixLevel)
+                                        If DigitsMixed = 0 Then DigitsMixed = 1
 
-                                        If (LettersCount - lName) > 0 Then
-                                            For I = 0 To LettersCount - lName - 1
+                                        If (LettersCount - LettersMixed) > 0 Then
+                                            For I = 0 To LettersCount - LettersMixed - 1
                                                 ib += 1
                                                 Result(ib) = RandomLetters(I)
                                             Next
@@ -1409,21 +1409,21 @@ Partial Module modMain
 
                                         ' This is the same ratio rule as in the three-group mix,
                                         ' with digits emitted first in each round.
-                                        If lName <= dName Then
+                                        If LettersMixed <= DigitsMixed Then
                                             StepA = 1
-                                            StepB = dName \ lName
+                                            StepB = DigitsMixed \ LettersMixed
                                         Else
-                                            StepA = lName \ dName
+                                            StepA = LettersMixed \ DigitsMixed
                                             StepB = 1
                                         End If
 
-                                        IndexA = LettersCount - lName - 1
+                                        IndexA = LettersCount - LettersMixed - 1
                                         IndexB = -1
 
-                                        For I = 0 To (lName + dName - 1)
+                                        For I = 0 To (LettersMixed + DigitsMixed - 1)
                                             For J = 0 To StepB - 1
                                                 IndexB += 1
-                                                If IndexB < dName Then
+                                                If IndexB < DigitsMixed Then
                                                     ib += 1
                                                     Result(ib) = RandomDigits(IndexB)
                                                 End If
@@ -1437,10 +1437,10 @@ Partial Module modMain
                                             Next
                                         Next
 
-                                        ' The digits not taken into the mix, from index dName on,
+                                        ' The digits not taken into the mix, from index DigitsMixed on,
                                         ' close the password.
-                                        If DigitsCount - dName > 0 Then
-                                            For I = dName To DigitsCount - 1
+                                        If DigitsCount - DigitsMixed > 0 Then
+                                            For I = DigitsMixed To DigitsCount - 1
                                                 ib += 1
                                                 Result(ib) = RandomDigits(I)
                                             Next
@@ -1449,14 +1449,14 @@ Partial Module modMain
                                     Else 'we do not add the mix chars
 
                                         'we fill the Result array:
-                                        If LettersCount > 0 AndAlso Not NeedLower Then
+                                        If LettersCount > 0 AndAlso Not LettersExcluded Then
                                             For I = 0 To (LettersCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomLetters(I)
                                             Next
                                         End If
 
-                                        If DigitsCount > 0 AndAlso Not NeedDigits Then
+                                        If DigitsCount > 0 AndAlso Not DigitsExcluded Then
                                             For I = 0 To (DigitsCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomDigits(I)
@@ -1471,14 +1471,14 @@ Partial Module modMain
                                     ib = -1
 
                                     'we fill the Result array:
-                                    If LettersCount > 0 AndAlso Not NeedLower Then
+                                    If LettersCount > 0 AndAlso Not LettersExcluded Then
                                         For I = 0 To (LettersCount - 1)
                                             ib += 1
                                             Result(ib) = RandomLetters(I)
                                         Next
                                     End If
 
-                                    If DigitsCount > 0 AndAlso Not NeedDigits Then
+                                    If DigitsCount > 0 AndAlso Not DigitsExcluded Then
                                         For I = 0 To (DigitsCount - 1)
                                             ib += 1
                                             Result(ib) = RandomDigits(I)
@@ -1503,40 +1503,40 @@ Partial Module modMain
                                     'reset the counter for the Result array:
                                     ib = -1
 
-                                    If (LettersCount > 0 AndAlso Not NeedLower AndAlso SpecialsCount > 0 AndAlso Not NeedSpecials) Then
+                                    If (LettersCount > 0 AndAlso Not LettersExcluded AndAlso SpecialsCount > 0 AndAlso Not SpecialsExcluded) Then
 
                                         ' Letters and specials follow the same layout as letters
                                         ' and digits: fixed letters, the interleaved section with
                                         ' specials first in each round, then the specials from
-                                        ' index sName.
-                                        Dim lName As Integer = CInt(LettersCount / 100 * .MixLevel)
-                                        If lName = 0 Then lName = 1
+                                        ' index SpecialsMixed.
+                                        Dim LettersMixed As Integer = CInt(LettersCount / 100 * .MixLevel)
+                                        If LettersMixed = 0 Then LettersMixed = 1
 
-                                        Dim sName As Integer = CInt(SpecialsCount / 100 * .MixLevel)
-                                        If sName = 0 Then sName = 1
+                                        Dim SpecialsMixed As Integer = CInt(SpecialsCount / 100 * .MixLevel)
+                                        If SpecialsMixed = 0 Then SpecialsMixed = 1
 
-                                        If (LettersCount - lName) > 0 Then
-                                            For I = 0 To LettersCount - lName - 1
+                                        If (LettersCount - LettersMixed) > 0 Then
+                                            For I = 0 To LettersCount - LettersMixed - 1
                                                 ib += 1
                                                 Result(ib) = RandomLetters(I)
                                             Next
                                         End If
 
-                                        If lName <= sName Then
+                                        If LettersMixed <= SpecialsMixed Then
                                             StepA = 1
-                                            StepB = sName \ lName
+                                            StepB = SpecialsMixed \ LettersMixed
                                         Else
-                                            StepA = lName \ sName
+                                            StepA = LettersMixed \ SpecialsMixed
                                             StepB = 1
                                         End If
 
-                                        IndexA = LettersCount - lName - 1
+                                        IndexA = LettersCount - LettersMixed - 1
                                         IndexB = -1
 
-                                        For I = 0 To (lName + sName - 1)
+                                        For I = 0 To (LettersMixed + SpecialsMixed - 1)
                                             For J = 0 To StepB - 1
                                                 IndexB += 1
-                                                If IndexB < sName Then
+                                                If IndexB < SpecialsMixed Then
                                                     ib += 1
                                                     Result(ib) = RandomSpecials(IndexB)
                                                 End If
@@ -1550,8 +1550,8 @@ Partial Module modMain
                                             Next
                                         Next
 
-                                        If SpecialsCount - sName > 0 Then
-                                            For I = sName To SpecialsCount - 1
+                                        If SpecialsCount - SpecialsMixed > 0 Then
+                                            For I = SpecialsMixed To SpecialsCount - 1
                                                 ib += 1
                                                 Result(ib) = RandomSpecials(I)
                                             Next
@@ -1560,14 +1560,14 @@ Partial Module modMain
                                     Else 'we do not add the mix chars
 
                                         'we fill the Result array:
-                                        If LettersCount > 0 AndAlso Not NeedLower Then
+                                        If LettersCount > 0 AndAlso Not LettersExcluded Then
                                             For I = 0 To (LettersCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomLetters(I)
                                             Next
                                         End If
 
-                                        If SpecialsCount > 0 AndAlso Not NeedSpecials Then
+                                        If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
                                             For I = 0 To (SpecialsCount - 1)
                                                 ib += 1
                                                 Result(ib) = RandomSpecials(I)
@@ -1582,14 +1582,14 @@ Partial Module modMain
                                     ib = -1
 
                                     'we fill the Result array:
-                                    If LettersCount > 0 AndAlso Not NeedLower Then
+                                    If LettersCount > 0 AndAlso Not LettersExcluded Then
                                         For I = 0 To (LettersCount - 1)
                                             ib += 1
                                             Result(ib) = RandomLetters(I)
                                         Next
                                     End If
 
-                                    If SpecialsCount > 0 AndAlso Not NeedSpecials Then
+                                    If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
 
                                         For I = 0 To (SpecialsCount - 1)
                                             ib += 1
@@ -1604,7 +1604,7 @@ Partial Module modMain
 
                             ' In the letters-only case, Result is rebuilt only when RandomLetters
                             ' was filled; otherwise it is Nothing, which gives "".
-                            If x > 0 AndAlso Not RandomLetters Is Nothing AndAlso Not NeedLower Then 'we add the letters chars:
+                            If x > 0 AndAlso Not RandomLetters Is Nothing AndAlso Not LettersExcluded Then 'we add the letters chars:
 
                                 'Reset the result array:
                                 ReDim Result(x - 1)
@@ -1638,40 +1638,40 @@ Partial Module modMain
                                 'reset the counter for the Result array:
                                 ib = -1
 
-                                If (DigitsCount > 0 AndAlso Not NeedDigits AndAlso SpecialsCount > 0 AndAlso Not NeedSpecials) Then
+                                If (DigitsCount > 0 AndAlso Not DigitsExcluded AndAlso SpecialsCount > 0 AndAlso Not SpecialsExcluded) Then
 
                                     ' With no letters, digits take the letters' role: the first
-                                    ' DigitsCount - dName digits stay fixed, the last dName are
-                                    ' interleaved with the first sName specials, and the rest of
+                                    ' DigitsCount - DigitsMixed digits stay fixed, the last DigitsMixed are
+                                    ' interleaved with the first SpecialsMixed specials, and the rest of
                                     ' the specials follow.
-                                    Dim dName As Integer = CInt(DigitsCount / 100 * .MixLevel)
-                                    If dName = 0 Then dName = 1
+                                    Dim DigitsMixed As Integer = CInt(DigitsCount / 100 * .MixLevel)
+                                    If DigitsMixed = 0 Then DigitsMixed = 1
 
-                                    Dim sName As Integer = CInt(SpecialsCount / 100 * .MixLevel)
-                                    If sName = 0 Then sName = 1
+                                    Dim SpecialsMixed As Integer = CInt(SpecialsCount / 100 * .MixLevel)
+                                    If SpecialsMixed = 0 Then SpecialsMixed = 1
 
-                                    If (DigitsCount - dName) > 0 Then
-                                        For I = 0 To DigitsCount - dName - 1
+                                    If (DigitsCount - DigitsMixed) > 0 Then
+                                        For I = 0 To DigitsCount - DigitsMixed - 1
                                             ib += 1
                                             Result(ib) = RandomDigits(I)
                                         Next
                                     End If
 
-                                    If dName <= sName Then
+                                    If DigitsMixed <= SpecialsMixed Then
                                         StepA = 1
-                                        StepB = sName \ dName
+                                        StepB = SpecialsMixed \ DigitsMixed
                                     Else
-                                        StepA = dName \ sName
+                                        StepA = DigitsMixed \ SpecialsMixed
                                         StepB = 1
                                     End If
 
-                                    IndexA = DigitsCount - dName - 1
+                                    IndexA = DigitsCount - DigitsMixed - 1
                                     IndexB = -1
 
-                                    For I = 0 To (dName + sName - 1)
+                                    For I = 0 To (DigitsMixed + SpecialsMixed - 1)
                                         For J = 0 To StepB - 1
                                             IndexB += 1
-                                            If IndexB < sName Then
+                                            If IndexB < SpecialsMixed Then
                                                 ib += 1
                                                 Result(ib) = RandomSpecials(IndexB)
                                             End If
@@ -1685,8 +1685,8 @@ Partial Module modMain
                                         Next
                                     Next
 
-                                    If SpecialsCount - sName > 0 Then
-                                        For I = sName To SpecialsCount - 1
+                                    If SpecialsCount - SpecialsMixed > 0 Then
+                                        For I = SpecialsMixed To SpecialsCount - 1
                                             ib += 1
                                             Result(ib) = RandomSpecials(I)
                                         Next
@@ -1695,14 +1695,14 @@ Partial Module modMain
                                 Else 'we do not add the mix chars
 
                                     'we fill the Result array:
-                                    If DigitsCount > 0 AndAlso Not NeedDigits Then
+                                    If DigitsCount > 0 AndAlso Not DigitsExcluded Then
                                         For I = 0 To (DigitsCount - 1)
                                             ib += 1
                                             Result(ib) = RandomDigits(I)
                                         Next
                                     End If
 
-                                    If SpecialsCount > 0 AndAlso Not NeedSpecials Then
+                                    If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
                                         For I = 0 To (SpecialsCount - 1)
                                             ib += 1
                                             Result(ib) = RandomSpecials(I)
@@ -1716,14 +1716,14 @@ Partial Module modMain
                                 ib = -1
 
                                 'we fill the Result array:
-                                If DigitsCount > 0 AndAlso Not NeedDigits Then
+                                If DigitsCount > 0 AndAlso Not DigitsExcluded Then
                                     For I = 0 To (DigitsCount - 1)
                                         ib += 1
                                         Result(ib) = RandomDigits(I)
                                     Next
                                 End If
 
-                                If SpecialsCount > 0 AndAlso Not NeedSpecials Then
+                                If SpecialsCount > 0 AndAlso Not SpecialsExcluded Then
                                     For I = 0 To (SpecialsCount - 1)
                                         ib += 1
                                         Result(ib) = RandomSpecials(I)
@@ -1737,7 +1737,7 @@ Partial Module modMain
 
                         ' In the digits-only case, Result is rebuilt only when RandomDigits was
                         ' filled; otherwise it is Nothing, which gives "".
-                        If x > 0 AndAlso Not RandomDigits Is Nothing AndAlso Not NeedDigits Then 'we add the digits chars:
+                        If x > 0 AndAlso Not RandomDigits Is Nothing AndAlso Not DigitsExcluded Then 'we add the digits chars:
 
                             'Reset the result array:
                             ReDim Result(x - 1)
@@ -1760,7 +1760,7 @@ Partial Module modMain
 
                     ' In the specials-only case, Result is rebuilt only when RandomSpecials was
                     ' filled; otherwise it is Nothing, which gives "".
-                    If x > 0 AndAlso Not RandomSpecials Is Nothing AndAlso Not NeedSpecials Then 'we add the specials chars:
+                    If x > 0 AndAlso Not RandomSpecials Is Nothing AndAlso Not SpecialsExcluded Then 'we add the specials chars:
 
                         'Reset the result array:
                         ReDim Result(x - 1)
