@@ -465,30 +465,30 @@ Partial Module modMain
 	''' <summary>
 	''' Determines if one Password Manager password entry is equal to another.
 	''' </summary>
-	''' <param name="ToEntry">The Password Manager password entry to compare.</param>
-	''' <param name="FrEntry">The second Password Manager password entry to compare.</param>
+	''' <param name="EntryA">The Password Manager password entry to compare.</param>
+	''' <param name="EntryB">The second Password Manager password entry to compare.</param>
 	''' <returns>Boolean (whether equal or not)</returns>
-	Friend Function PwdEntryEqual(ByRef ToEntry As clsPasswordElement, ByRef FrEntry As clsPasswordElement) As Boolean
+	Friend Function PwdEntryEqual(ByRef EntryA As clsPasswordElement, ByRef EntryB As clsPasswordElement) As Boolean
 		' This makes the same per-entry checks as the loop in PMOEqual, in the same order. A field
 		' added to the entry must be added here, in PMOEqual and in CopyPwdEntry. Otherwise a
 		' fresh copy would compare unequal, or an edit would go unnoticed. Both entries must be
 		' non-Nothing: even two Nothing entries return False through the Catch.
 		Try
-			With ToEntry
-				String.Intern(FrEntry.EntryName)
+			With EntryA
+				String.Intern(EntryB.EntryName)
 				String.Intern(.EntryName)
-				If Not String.Equals(.EntryName, FrEntry.EntryName) Then Return False
-				String.Intern(FrEntry.LoginName)
+				If Not String.Equals(.EntryName, EntryB.EntryName) Then Return False
+				String.Intern(EntryB.LoginName)
 				String.Intern(.LoginName)
-				If Not String.Equals(.LoginName, FrEntry.LoginName) Then Return False
-				String.Intern(FrEntry.NameDateCreated)
+				If Not String.Equals(.LoginName, EntryB.LoginName) Then Return False
+				String.Intern(EntryB.NameDateCreated)
 				String.Intern(.NameDateCreated)
-				If Not String.Equals(.NameDateCreated, FrEntry.NameDateCreated) Then Return False
-				If .NameDaysToChange <> FrEntry.NameDaysToChange Then Return False
-				If .NameDispDaysLeft <> FrEntry.NameDispDaysLeft Then Return False
+				If Not String.Equals(.NameDateCreated, EntryB.NameDateCreated) Then Return False
+				If .NameDaysToChange <> EntryB.NameDaysToChange Then Return False
+				If .NameDispDaysLeft <> EntryB.NameDispDaysLeft Then Return False
 				' Nothing on both sides is equal, and Nothing on one side returns False. The
 				' settings are compared only when both exist.
-				If FrEntry.NameGenSetup Is Nothing Then
+				If EntryB.NameGenSetup Is Nothing Then
 					If .NameGenSetup Is Nothing Then
 					Else
 						Return False
@@ -498,12 +498,12 @@ Partial Module modMain
 						Return False
 					Else
 						With .NameGenSetup
-							If .MinLength <> FrEntry.NameGenSetup.MinLength Then Return False
-							If .MaxLength <> FrEntry.NameGenSetup.MaxLength Then Return False
-							If .IncludeLetters <> FrEntry.NameGenSetup.IncludeLetters Then Return False
-							If .UseUpperCase <> FrEntry.NameGenSetup.UseUpperCase Then Return False
-							If .UseLowerCase <> FrEntry.NameGenSetup.UseLowerCase Then Return False
-							If FrEntry.NameGenSetup.LettersConfig Is Nothing Then
+							If .MinLength <> EntryB.NameGenSetup.MinLength Then Return False
+							If .MaxLength <> EntryB.NameGenSetup.MaxLength Then Return False
+							If .IncludeLetters <> EntryB.NameGenSetup.IncludeLetters Then Return False
+							If .UseUpperCase <> EntryB.NameGenSetup.UseUpperCase Then Return False
+							If .UseLowerCase <> EntryB.NameGenSetup.UseLowerCase Then Return False
+							If EntryB.NameGenSetup.LettersConfig Is Nothing Then
 								If .LettersConfig Is Nothing Then
 								Else
 									Return False
@@ -512,11 +512,11 @@ Partial Module modMain
 								If .LettersConfig Is Nothing Then
 									Return False
 								Else
-									If .LettersConfig.Percent <> FrEntry.NameGenSetup.LettersConfig.Percent Then Return False
+									If .LettersConfig.Percent <> EntryB.NameGenSetup.LettersConfig.Percent Then Return False
 								End If
 							End If
-							If .IncludeDigits <> FrEntry.NameGenSetup.IncludeDigits Then Return False
-							If FrEntry.NameGenSetup.DigitsConfig Is Nothing Then
+							If .IncludeDigits <> EntryB.NameGenSetup.IncludeDigits Then Return False
+							If EntryB.NameGenSetup.DigitsConfig Is Nothing Then
 								If .DigitsConfig Is Nothing Then
 								Else
 									Return False
@@ -525,11 +525,11 @@ Partial Module modMain
 								If .DigitsConfig Is Nothing Then
 									Return False
 								Else
-									If .DigitsConfig.Percent <> FrEntry.NameGenSetup.DigitsConfig.Percent Then Return False
+									If .DigitsConfig.Percent <> EntryB.NameGenSetup.DigitsConfig.Percent Then Return False
 								End If
 							End If
-							If .IncludeSpecials <> FrEntry.NameGenSetup.IncludeSpecials Then Return False
-							If FrEntry.NameGenSetup.SpecialsConfig Is Nothing Then
+							If .IncludeSpecials <> EntryB.NameGenSetup.IncludeSpecials Then Return False
+							If EntryB.NameGenSetup.SpecialsConfig Is Nothing Then
 								If .SpecialsConfig Is Nothing Then
 								Else
 									Return False
@@ -538,12 +538,12 @@ Partial Module modMain
 								If .SpecialsConfig Is Nothing Then
 									Return False
 								Else
-									If .SpecialsConfig.Percent <> FrEntry.NameGenSetup.SpecialsConfig.Percent Then Return False
+									If .SpecialsConfig.Percent <> EntryB.NameGenSetup.SpecialsConfig.Percent Then Return False
 								End If
 							End If
-							If .Mix <> FrEntry.NameGenSetup.Mix Then Return False
-							If .MixLevel <> FrEntry.NameGenSetup.MixLevel Then Return False
-							If FrEntry.NameGenSetup.ExcludeChars Is Nothing Then
+							If .Mix <> EntryB.NameGenSetup.Mix Then Return False
+							If .MixLevel <> EntryB.NameGenSetup.MixLevel Then Return False
+							If EntryB.NameGenSetup.ExcludeChars Is Nothing Then
 								If .ExcludeChars Is Nothing Then
 								Else
 									Return False
@@ -553,12 +553,12 @@ Partial Module modMain
 									Return False
 								Else
 									' The lengths are checked first, so the loop cannot index past
-									' the end of ToEntry's array.
-									If .ExcludeChars.Length <> FrEntry.NameGenSetup.ExcludeChars.Length Then Return False
-									For j As Integer = 0 To FrEntry.NameGenSetup.ExcludeChars.Length - 1
-										String.Intern(FrEntry.NameGenSetup.ExcludeChars(j))
+									' the end of EntryA's array.
+									If .ExcludeChars.Length <> EntryB.NameGenSetup.ExcludeChars.Length Then Return False
+									For j As Integer = 0 To EntryB.NameGenSetup.ExcludeChars.Length - 1
+										String.Intern(EntryB.NameGenSetup.ExcludeChars(j))
 										String.Intern(.ExcludeChars(j))
-										If Not String.Equals(.ExcludeChars(j), FrEntry.NameGenSetup.ExcludeChars(j)) Then Return False
+										If Not String.Equals(.ExcludeChars(j), EntryB.NameGenSetup.ExcludeChars(j)) Then Return False
 									Next
 								End If
 							End If
@@ -567,15 +567,15 @@ Partial Module modMain
 				End If
 				' Password, PwdDateCreated and PasswordNote must be non-Nothing on both sides.
 				' String.Intern throws on Nothing, and the Catch returns False.
-				String.Intern(FrEntry.Password)
+				String.Intern(EntryB.Password)
 				String.Intern(.Password)
-				If Not String.Equals(.Password, FrEntry.Password) Then Return False
-				String.Intern(FrEntry.PwdDateCreated)
+				If Not String.Equals(.Password, EntryB.Password) Then Return False
+				String.Intern(EntryB.PwdDateCreated)
 				String.Intern(.PwdDateCreated)
-				If Not String.Equals(.PwdDateCreated, FrEntry.PwdDateCreated) Then Return False
-				If .PwdDaysToChange <> FrEntry.PwdDaysToChange Then Return False
-				If .PwdDispDaysLeft <> FrEntry.PwdDispDaysLeft Then Return False
-				If FrEntry.PwdGenSetup Is Nothing Then
+				If Not String.Equals(.PwdDateCreated, EntryB.PwdDateCreated) Then Return False
+				If .PwdDaysToChange <> EntryB.PwdDaysToChange Then Return False
+				If .PwdDispDaysLeft <> EntryB.PwdDispDaysLeft Then Return False
+				If EntryB.PwdGenSetup Is Nothing Then
 					If .PwdGenSetup Is Nothing Then
 					Else
 						Return False
@@ -585,12 +585,12 @@ Partial Module modMain
 						Return False
 					Else
 						With .PwdGenSetup
-							If .MinLength <> FrEntry.PwdGenSetup.MinLength Then Return False
-							If .MaxLength <> FrEntry.PwdGenSetup.MaxLength Then Return False
-							If .IncludeLetters <> FrEntry.PwdGenSetup.IncludeLetters Then Return False
-							If .UseUpperCase <> FrEntry.PwdGenSetup.UseUpperCase Then Return False
-							If .UseLowerCase <> FrEntry.PwdGenSetup.UseLowerCase Then Return False
-							If FrEntry.PwdGenSetup.LettersConfig Is Nothing Then
+							If .MinLength <> EntryB.PwdGenSetup.MinLength Then Return False
+							If .MaxLength <> EntryB.PwdGenSetup.MaxLength Then Return False
+							If .IncludeLetters <> EntryB.PwdGenSetup.IncludeLetters Then Return False
+							If .UseUpperCase <> EntryB.PwdGenSetup.UseUpperCase Then Return False
+							If .UseLowerCase <> EntryB.PwdGenSetup.UseLowerCase Then Return False
+							If EntryB.PwdGenSetup.LettersConfig Is Nothing Then
 								If .LettersConfig Is Nothing Then
 								Else
 									Return False
@@ -599,11 +599,11 @@ Partial Module modMain
 								If .LettersConfig Is Nothing Then
 									Return False
 								Else
-									If .LettersConfig.Percent <> FrEntry.PwdGenSetup.LettersConfig.Percent Then Return False
+									If .LettersConfig.Percent <> EntryB.PwdGenSetup.LettersConfig.Percent Then Return False
 								End If
 							End If
-							If .IncludeDigits <> FrEntry.PwdGenSetup.IncludeDigits Then Return False
-							If FrEntry.PwdGenSetup.DigitsConfig Is Nothing Then
+							If .IncludeDigits <> EntryB.PwdGenSetup.IncludeDigits Then Return False
+							If EntryB.PwdGenSetup.DigitsConfig Is Nothing Then
 								If .DigitsConfig Is Nothing Then
 								Else
 									Return False
@@ -612,11 +612,11 @@ Partial Module modMain
 								If .DigitsConfig Is Nothing Then
 									Return False
 								Else
-									If .DigitsConfig.Percent <> FrEntry.PwdGenSetup.DigitsConfig.Percent Then Return False
+									If .DigitsConfig.Percent <> EntryB.PwdGenSetup.DigitsConfig.Percent Then Return False
 								End If
 							End If
-							If .IncludeSpecials <> FrEntry.PwdGenSetup.IncludeSpecials Then Return False
-							If FrEntry.PwdGenSetup.SpecialsConfig Is Nothing Then
+							If .IncludeSpecials <> EntryB.PwdGenSetup.IncludeSpecials Then Return False
+							If EntryB.PwdGenSetup.SpecialsConfig Is Nothing Then
 								If .SpecialsConfig Is Nothing Then
 								Else
 									Return False
@@ -625,12 +625,12 @@ Partial Module modMain
 								If .SpecialsConfig Is Nothing Then
 									Return False
 								Else
-									If .SpecialsConfig.Percent <> FrEntry.PwdGenSetup.SpecialsConfig.Percent Then Return False
+									If .SpecialsConfig.Percent <> EntryB.PwdGenSetup.SpecialsConfig.Percent Then Return False
 								End If
 							End If
-							If .Mix <> FrEntry.PwdGenSetup.Mix Then Return False
-							If .MixLevel <> FrEntry.PwdGenSetup.MixLevel Then Return False
-							If FrEntry.PwdGenSetup.ExcludeChars Is Nothing Then
+							If .Mix <> EntryB.PwdGenSetup.Mix Then Return False
+							If .MixLevel <> EntryB.PwdGenSetup.MixLevel Then Return False
+							If EntryB.PwdGenSetup.ExcludeChars Is Nothing Then
 								If .ExcludeChars Is Nothing Then
 								Else
 									Return False
@@ -639,11 +639,11 @@ Partial Module modMain
 								If .ExcludeChars Is Nothing Then
 									Return False
 								Else
-									If .ExcludeChars.Length <> FrEntry.PwdGenSetup.ExcludeChars.Length Then Return False
-									For j As Integer = 0 To FrEntry.PwdGenSetup.ExcludeChars.Length - 1
-										String.Intern(FrEntry.PwdGenSetup.ExcludeChars(j))
+									If .ExcludeChars.Length <> EntryB.PwdGenSetup.ExcludeChars.Length Then Return False
+									For j As Integer = 0 To EntryB.PwdGenSetup.ExcludeChars.Length - 1
+										String.Intern(EntryB.PwdGenSetup.ExcludeChars(j))
 										String.Intern(.ExcludeChars(j))
-										If Not String.Equals(.ExcludeChars(j), FrEntry.PwdGenSetup.ExcludeChars(j)) Then Return False
+										If Not String.Equals(.ExcludeChars(j), EntryB.PwdGenSetup.ExcludeChars(j)) Then Return False
 									Next
 								End If
 							End If
@@ -652,7 +652,7 @@ Partial Module modMain
 				End If
 				' ChangeHistory alone tolerates Nothing. Two Nothing values count as equal, and
 				' one Nothing counts as different.
-				If FrEntry.ChangeHistory Is Nothing Then
+				If EntryB.ChangeHistory Is Nothing Then
 					If .ChangeHistory Is Nothing Then
 					Else
 						Return False
@@ -661,14 +661,14 @@ Partial Module modMain
 					If .ChangeHistory Is Nothing Then
 						Return False
 					Else
-						String.Intern(FrEntry.ChangeHistory)
+						String.Intern(EntryB.ChangeHistory)
 						String.Intern(.ChangeHistory)
-						If Not String.Equals(.ChangeHistory, FrEntry.ChangeHistory) Then Return False
+						If Not String.Equals(.ChangeHistory, EntryB.ChangeHistory) Then Return False
 					End If
 				End If
-				String.Intern(FrEntry.PasswordNote)
+				String.Intern(EntryB.PasswordNote)
 				String.Intern(.PasswordNote)
-				If Not String.Equals(.PasswordNote, FrEntry.PasswordNote) Then Return False
+				If Not String.Equals(.PasswordNote, EntryB.PasswordNote) Then Return False
 			End With
 			' This is reached only when every field and setting matched.
 			Return True
