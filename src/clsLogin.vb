@@ -33,8 +33,7 @@ Friend Class clsLogin
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Dim sHeader As String, sHomeSite As String, eErr As String
-        Dim MSG0x3 As String
+        Dim sHeader As String, sOuterError As String, sInnerError As String
 
         Try
             ' GVar.Count is shared and counts every submit, from both Enter and OK. Once three
@@ -44,20 +43,20 @@ Friend Class clsLogin
                 GVar.Count += 1
                 GVar.Pwd = Trim(tbxLoginPassword.Text)
 
-                sHomeSite = Nothing
+                sOuterError = Nothing
                 ' Two stages: the stored header is decrypted with the typed password, and that
                 ' result is decrypted with GVar.HomeSite. The fourth argument is an error output;
-                ' eErr reports the first stage and sHomeSite the second.
-                sHeader = SPMTool.Decrypt(SPMTool.Decrypt(GVar.FileHeader, "", GVar.Pwd, eErr), _
-                                             "", GVar.HomeSite, sHomeSite)
-                If eErr = String.Empty AndAlso sHeader = "Simple Password Manager 1.0" Then
+                ' sInnerError reports the first stage and sOuterError the second.
+                sHeader = SPMTool.Decrypt(SPMTool.Decrypt(GVar.FileHeader, "", GVar.Pwd, sInnerError), _
+                                             "", GVar.HomeSite, sOuterError)
+                If sInnerError = String.Empty AndAlso sHeader = "Simple Password Manager 1.0" Then
                     String.Intern(sHeader)
-                    String.Intern(eErr)
-                    String.Intern(sHomeSite)
+                    String.Intern(sInnerError)
+                    String.Intern(sOuterError)
                 End If
 
                 ' A login succeeds only when neither stage reports an error.
-                If Trim(eErr) = String.Empty AndAlso Trim(sHomeSite) = String.Empty Then
+                If Trim(sInnerError) = String.Empty AndAlso Trim(sOuterError) = String.Empty Then
 
                     ' An empty header still closes with OK, but it marks the vault as not valid.
                     If String.Equals(sHeader, String.Empty) Then GVar.Valid = False Else GVar.Valid = True
@@ -67,13 +66,11 @@ Friend Class clsLogin
                     Exit Sub
                 End If
 
-                MSG0x3 = "[dettpLHRw@dHd@lQbo>\msjv>j>KEQJ[oywwDvMG]I["
-
                 labError.ForeColor = System.Drawing.Color.Red
 
-                ' The message is decrypted for display. sHomeSite is reused here as its error
+                ' The message is decrypted for display. sOuterError is reused here as its error
                 ' output.
-                labError.Text = SPMTool.Decrypt(MSG0x3, "", "", sHomeSite)
+                labError.Text = SPMTool.Decrypt("[dettpLHRw@dHd@lQbo>\msjv>j>KEQJ[oywwDvMG]I[", "", "", sOuterError)
                 ' Count was already incremented. For example, after the second failure Count is 2,
                 ' so a retry is allowed; after the third it is 3, so the dialog locks.
                 If GVar.Count < 3 Then
@@ -147,28 +144,27 @@ Friend Class clsLogin
                                                        ByVal e As System.Windows.Forms.KeyPressEventArgs) _
                                                        Handles tbxLoginPassword.KeyPress
 
-        Dim sHeader As String, sHomeSite As String, eErr As String
-        Dim MSG0x3 As String
+        Dim sHeader As String, sOuterError As String, sInnerError As String
 
         Try
             Select Case Asc(e.KeyChar)
-                ' Enter (13) repeats the OK button logic. Keep both handlers identical.
-                Case 13
+                ' Enter repeats the OK button logic. Keep both handlers identical.
+                Case Keys.Enter
                     If GVar.Count < 3 Then
 
                         GVar.Count += 1
                         GVar.Pwd = Trim(tbxLoginPassword.Text)
 
-                        sHomeSite = Nothing
-                        sHeader = SPMTool.Decrypt(SPMTool.Decrypt(GVar.FileHeader, "", GVar.Pwd, eErr), _
-                                                     "", GVar.HomeSite, sHomeSite)
-                        If eErr = String.Empty AndAlso sHeader = "Simple Password Manager 1.0" Then
+                        sOuterError = Nothing
+                        sHeader = SPMTool.Decrypt(SPMTool.Decrypt(GVar.FileHeader, "", GVar.Pwd, sInnerError), _
+                                                     "", GVar.HomeSite, sOuterError)
+                        If sInnerError = String.Empty AndAlso sHeader = "Simple Password Manager 1.0" Then
                             String.Intern(sHeader)
-                            String.Intern(eErr)
-                            String.Intern(sHomeSite)
+                            String.Intern(sInnerError)
+                            String.Intern(sOuterError)
                         End If
 
-                        If Trim(eErr) = String.Empty AndAlso Trim(sHomeSite) = String.Empty Then
+                        If Trim(sInnerError) = String.Empty AndAlso Trim(sOuterError) = String.Empty Then
 
                             If String.Equals(sHeader, String.Empty) Then GVar.Valid = False Else GVar.Valid = True
 
@@ -176,10 +172,9 @@ Friend Class clsLogin
                             Exit Sub
                         End If
 
-                        MSG0x3 = "[dettpLHRw@dHd@lQbo>\msjv>j>KEQJ[oywwDvMG]I["
                         labError.ForeColor = System.Drawing.Color.Red
 
-                        labError.Text = SPMTool.Decrypt(MSG0x3, "", "", sHomeSite)
+                        labError.Text = SPMTool.Decrypt("[dettpLHRw@dHd@lQbo>\msjv>j>KEQJ[oywwDvMG]I[", "", "", sOuterError)
                         If GVar.Count < 3 Then
                             String.Intern(GVar.Hints)
                             If Not Trim(GVar.Hints) = String.Empty Then
