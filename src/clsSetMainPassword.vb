@@ -16,12 +16,12 @@ Friend Class clsSetMainPassword
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Dim tmpString As String = String.Intern(Me.tbxLoginPassword.Text)
-        Dim tmpString2 As String = String.Intern(Me.tbxConfirm.Text)
+        String.Intern(Me.tbxLoginPassword.Text)
+        String.Intern(Me.tbxConfirm.Text)
 
         Dim strTmpMsg As String
         Dim strTmpResult As String
-        Dim P As String
+        Dim strError As String
 
         Try
             ' String.Equals compares ordinally, so passwords that differ only in letter case count
@@ -31,16 +31,16 @@ Friend Class clsSetMainPassword
                 ' accepted.
                 If String.Equals(Me.tbxLoginPassword.Text, String.Empty) Then
                     strTmpMsg = "gmTN_>AOP=@O<P\qlCRGLk?@_`emRRhtnoo@u\>vepw>JFsYgH@PlI]VttQlLRF[]"
-                    strTmpResult = modMain.Decrypt(strTmpMsg, "", "", P) & ControlChars.NewLine
+                    strTmpResult = modMain.Decrypt(strTmpMsg, "", "", strError) & ControlChars.NewLine
                     strTmpMsg = "W<mo]`CsCesXG];E?EnEr_?unPlRvJplkNR?[ak@Q?aaYT=BolbGH>kZk>NNl?nsPlc[]"
-                    strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", P) & ControlChars.NewLine
+                    strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", strError) & ControlChars.NewLine
                     strTmpMsg = "kqCUkJwbxHXxwKkv_oJUn?csOmPikNo?t`yuqHi=fb<cD?WmX>[vPiF`U]p["
-                    strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", P) & ControlChars.NewLine
+                    strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", strError) & ControlChars.NewLine
                     strTmpMsg = "kdqMk<cliJE;NKjI;OLWYM`zr>=IzNwk>SQAVOVdZGKpfBOo_]e["
-                    strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", P)
+                    strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", strError)
                     ' A reply of 1 accepts the empty password and closes the dialog with OK. Any
                     ' other reply leaves the dialog open with focus back on the password field.
-                    If modMain.MsgWin(strTmpResult, "Set Login Password", 1, 4) = 1 Then
+                    If modMain.MsgWin(strTmpResult, "Set Login Password", 1, 4) = DialogResult.OK Then
                         Me.DialogResult = DialogResult.OK
                         Exit Sub
                     Else
@@ -56,7 +56,7 @@ Friend Class clsSetMainPassword
                 ' The red colour marks the message as a mismatch error. The TextChanged, Click and
                 ' KeyDown handlers clear the message only when it is red.
                 Me.labError.ForeColor = Color.Red
-                Me.labError.Text = modMain.Decrypt(strTmpMsg, "", "", P)
+                Me.labError.Text = modMain.Decrypt(strTmpMsg, "", "", strError)
                 ' The confirmation text is selected so it can be retyped without clearing it
                 ' first.
                 Me.tbxConfirm.SelectionStart = 0
@@ -123,14 +123,13 @@ Friend Class clsSetMainPassword
     End Sub
 
     ''' <summary>
-    ''' Character 13 is Enter. It moves focus to the confirmation field only when that field can
-    ''' take focus.
+    ''' Enter moves focus to the confirmation field only when that field can take focus.
     ''' </summary>
     Private Sub tbxLoginPassword_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbxLoginPassword.KeyPress
         Dim intKeyChar As Integer
         intKeyChar = Asc(e.KeyChar)
 
-        If intKeyChar = 13 Then
+        If intKeyChar = Keys.Enter Then
             If Me.tbxConfirm.Enabled = True AndAlso Me.tbxConfirm.Visible = True Then
                 Me.tbxConfirm.Focus()
                 Exit Sub
@@ -145,7 +144,7 @@ Friend Class clsSetMainPassword
         Dim intKeyChar As Integer
         intKeyChar = Asc(e.KeyChar)
 
-        If intKeyChar = 13 Then
+        If intKeyChar = Keys.Enter Then
             If Me.tbxHints.Enabled = True AndAlso Me.tbxHints.Visible = True Then
                 Me.tbxHints.Focus()
                 Exit Sub
@@ -217,7 +216,7 @@ Friend Class clsSetMainPassword
     ''' </summary>
     Private Sub tbxHints_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbxHints.KeyPress
 
-        Dim P As String
+        Dim strError As String
         Dim strTmpResult As String
         Dim strTmpMsg As String
 
@@ -225,21 +224,21 @@ Friend Class clsSetMainPassword
             Dim intKeyChar As Integer
             intKeyChar = Asc(e.KeyChar)
 
-            If intKeyChar = 13 Then
+            If intKeyChar = Keys.Enter Then
                 ' This mismatch branch also exits at once, so focus stays on the confirmation
                 ' field.
                 If Me.tbxLoginPassword.Text = Me.tbxConfirm.Text Then
-                    Dim tmpLogin As String = String.Intern(Me.tbxLoginPassword.Text)
+                    String.Intern(Me.tbxLoginPassword.Text)
                     If String.Equals(Me.tbxLoginPassword.Text, String.Empty) Then
                         strTmpMsg = "gmTN_>AOP=@O<P\qlCRGLk?@_`emRRhtnoo@u\>vepw>JFsYgH@PlI]VttQlLRF[]"
-                        strTmpResult = modMain.Decrypt(strTmpMsg, "", "", P) & ControlChars.NewLine
+                        strTmpResult = modMain.Decrypt(strTmpMsg, "", "", strError) & ControlChars.NewLine
                         strTmpMsg = "W<mo]`CsCesXG];E?EnEr_?unPlRvJplkNR?[ak@Q?aaYT=BolbGH>kZk>NNl?nsPlc[]"
-                        strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", P) & ControlChars.NewLine
+                        strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", strError) & ControlChars.NewLine
                         strTmpMsg = "kqCUkJwbxHXxwKkv_oJUn?csOmPikNo?t`yuqHi=fb<cD?WmX>[vPiF`U]p["
-                        strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", P) & ControlChars.NewLine
+                        strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", strError) & ControlChars.NewLine
                         strTmpMsg = "kdqMk<cliJE;NKjI;OLWYM`zr>=IzNwk>SQAVOVdZGKpfBOo_]e["
-                        strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", P)
-                        If modMain.MsgWin(strTmpResult, "Set Login Password", 1, 4) = 1 Then
+                        strTmpResult = strTmpResult & modMain.Decrypt(strTmpMsg, "", "", strError)
+                        If modMain.MsgWin(strTmpResult, "Set Login Password", 1, 4) = DialogResult.OK Then
                             Me.DialogResult = DialogResult.OK
                             Exit Sub
                         Else
@@ -251,7 +250,7 @@ Friend Class clsSetMainPassword
                 Else
                     strTmpMsg = "wgSPmBNPON?IoUfP]PoEfT^ntwWUxkwCszfUItu<fShac\]CvVsAgb\]mZcGluF[]"
                     Me.labError.ForeColor = Color.Red
-                    Me.labError.Text = modMain.Decrypt(strTmpMsg, "", "", P)
+                    Me.labError.Text = modMain.Decrypt(strTmpMsg, "", "", strError)
                     Me.tbxConfirm.SelectionStart = 0
                     Me.tbxConfirm.SelectionLength = Me.tbxConfirm.TextLength
                     Me.tbxConfirm.Focus()
