@@ -81,11 +81,11 @@ Partial Module modMain
         Dim iPos As Integer
         Dim iDataLength As Integer
         Dim sData As String
-        Dim sDataTrim As String
+        Dim sTitle As String
         Dim sTAppName As String
         Dim sTAppVersion As String
-        Dim i2 As Integer
-        Dim iTemp As Integer
+        Dim iEntry As Integer
+        Dim iAnswer As Integer
         Dim pwo As clsPasswordElement()
 
         Try
@@ -136,7 +136,7 @@ Partial Module modMain
                     ' not found.
                     sData = Trim(sReader.ReadLine)
                     If String.Equals(sData, String.Empty) = False Then
-                        '   (1) search for hint hash as a substring
+                        '   search for hint hash as a substring
                         sHash = SPMTool.Hash("<Hints>")
                         sHintsEndHash = SPMTool.Hash("</Hints>")
                         iDataLength = sData.Length
@@ -181,12 +181,12 @@ Partial Module modMain
                     sTemp = "q]LRDHJOouY;NCSqWELCtT<_]qV]M^NQX`t]S["
                     sData = sData & Decrypt(sTemp, "", "", sError)
                     sTemp = "cYaRBSHkWIugNqDCwRAMLZZIkyLw[`m`tFxi__QmmrCcsEp?Cwa]Q["
-                    sDataTrim = Decrypt(sTemp, "", "", sError)
-                    iTemp = MsgWin(sData, sDataTrim, 4, 1)
-                    ' The file is deleted and recreated only when MsgWin returns 6. Any other
+                    sTitle = Decrypt(sTemp, "", "", sError)
+                    iAnswer = MsgWin(sData, sTitle, 4, 1)
+                    ' The file is deleted and recreated only when the answer is Yes. Any other
                     ' answer leaves bItemFound False, so the main form is never opened and Main
                     ' returns.
-                    If iTemp = 6 Then
+                    If iAnswer = DialogResult.Yes Then
                         '   file should be deleted and a new one written with new data
                         '   provided by operator, otherwise exit
                         File.Delete(sFileName)   'delete the existing file
@@ -378,9 +378,9 @@ Partial Module modMain
                 If GlobalPM.PasswordManager.PasswordList Is Nothing = False Then
                     iItemCount = GlobalPM.PasswordManager.PasswordList.Length
                     If iItemCount > 0 Then
-                        For i2 = 0 To (iItemCount - 1)
-                            oMainForm.lbxPwdList.Items.Add(GlobalPM.PasswordManager.PasswordList(i2).EntryName)
-                        Next i2
+                        For iEntry = 0 To (iItemCount - 1)
+                            oMainForm.lbxPwdList.Items.Add(GlobalPM.PasswordManager.PasswordList(iEntry).EntryName)
+                        Next iEntry
                         ' A saved index outside the list falls back to the first entry. For
                         ' example, index 12 after the trial list was cut to ten gives 0. An empty
                         ' or missing list keeps -1, which leaves nothing selected.
@@ -434,9 +434,9 @@ Partial Module modMain
                     sTemp = "?G]>nIrqKl[shqJnZOX[<>p^NULmn@IXOcsRcXCm>P_vzolYPvNMwsXti[HcGdw[]"
                     sData = sData & Decrypt(sTemp, "", "", sError)
                     sTemp = "?Px=WyawLqLWbTF?OW?RkHxzse[PiOdD>@`cFYNCNcAelgs[]"
-                    sDataTrim = Decrypt(sTemp, "", "", sError)
-                    iTemp = MsgWin(sData, sDataTrim, 4, 0)
-                    If iTemp = 6 Then
+                    sTitle = Decrypt(sTemp, "", "", sError)
+                    iAnswer = MsgWin(sData, sTitle, 4, 0)
+                    If iAnswer = DialogResult.Yes Then
                         If SaveSPMFile(sFileName, GlobalPM.PasswordManager) = False Then
                             '   no further action now, dialog was put up
                         End If
@@ -485,12 +485,12 @@ Partial Module modMain
         Dim sError As String = Nothing
         Dim sTemp As String
         Dim sData As String
-        Dim sDataTrim As String
+        Dim sTitle As String
         Dim sTAppName As String
         Dim sTAppVersion As String
         Dim bTUpdated As Boolean
         Dim i As Integer
-        Dim iTemp As Integer
+        Dim iPosition As Integer
         Dim sBuild As StringBuilder
         Dim sTFileName As String
 
@@ -522,15 +522,15 @@ Partial Module modMain
                                 sTemp = "[oB<sRpcHMGxMwLXoOTPDFDQmq\h<<?nl[gByryrUxr^M^xgT]k["
                                 sData = sData & Decrypt(sTemp, "", "", sError)
                                 sTemp = "kvrjBhovlQfgPOYj>RXBvs<W<;hQW^_lQF;[DE]XmLKxeCcTManMp@?MI]\["
-                                sDataTrim = Decrypt(sTemp, "", "", sError)
+                                sTitle = Decrypt(sTemp, "", "", sError)
                                 ' The last MsgWin argument differs depending on whether a global
                                 ' password manager already exists.
                                 If GlobalPM.PasswordManager Is Nothing Then
-                                    iTemp = 1
+                                    iPosition = 1
                                 Else
-                                    iTemp = 4
+                                    iPosition = 4
                                 End If
-                                If MsgWin(sData, sDataTrim, 4, iTemp) = 6 Then
+                                If MsgWin(sData, sTitle, 4, iPosition) = DialogResult.Yes Then
                                     '   Create and initialize the simple file load form
                                     sTFileName = Path.GetFileNameWithoutExtension(sFileName)
                                     sBuild = New StringBuilder()
@@ -591,7 +591,7 @@ Partial Module modMain
                     If File.Exists(sFileName) Then  ' If file does not exist, save without asking for overwrite permission
                         sTemp = "hLPE`mTjO=e`WH;YCDQ`m=mN`jwGNxgdzCsN`w<]U["
                         sData = "DM^KXLL`kqgBF?FLpy@>mkeH`eezAXoe^?hHP_Ir[NeNyWptk@?SW]pBiVYDFQWj;dn]n["
-                        If MsgWin(Decrypt(sData, "", "", sError), Decrypt(sTemp, "", "", sError), 4, 4) = 6 Then
+                        If MsgWin(Decrypt(sData, "", "", sError), Decrypt(sTemp, "", "", sError), 4, 4) = DialogResult.Yes Then
                             sTemp = "kUkqkeErFKXYwfmbiEgnMrZy]<plN_YACZ@GrfOl=J`YTeY[]"
                             sTAppName = SPMTool.Decrypt(sTemp, "", "", sError)
                             String.Intern(GlobalPM.PasswordManager.AppName)
