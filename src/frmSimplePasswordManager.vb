@@ -184,7 +184,7 @@ Friend Class frmSimplePasswordManager
 
         If SelectedEntry() Is Nothing Then Exit Sub
         With GlobalPM.PasswordManager
-            If Not .NoDeletionPrompt AndAlso MsgWin("Delete the entry " & .PasswordList(i).EntryName & "?", Text, 4, 0) <> 6 Then Exit Sub
+            If Not .NoDeletionPrompt AndAlso MsgWin("Delete the entry " & .PasswordList(i).EntryName & "?", Text, 4, 0) <> DialogResult.Yes Then Exit Sub
             lstEntries = New List(Of clsPasswordElement)(.PasswordList)
             lstEntries.RemoveAt(i)
             If lstEntries.Count = 0 Then .PasswordList = Nothing Else .PasswordList = lstEntries.ToArray()
