@@ -28,8 +28,7 @@ Partial Module modMain
         Dim bLeave, bLeaveExcChars As Boolean
         Dim iPos, iStartPos, iEndPos As Integer
         Dim sXML As String
-        Dim sPassword As String = GVar.Pwd
-        Dim sErr, sTemp As String
+        Dim sInnerError, sOuterError As String
         Dim oSPM As New clsPasswordManager
         Dim fsLoad As FileStream
         Dim srLoad As StreamReader
@@ -257,8 +256,8 @@ Partial Module modMain
                             ' removed first, and its output is what the GVar.HomeSite call
                             ' receives. Every text field in the file is read with this same pair
                             ' in this same order.
-                            oSPM.AppName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                            If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                            oSPM.AppName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                            If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                             ' Moving iPos past the end tag ensures the next search cannot find
                             ' this field's own tags again.
                             iPos = iEndPos + sAppNameEnd.Length
@@ -281,8 +280,8 @@ Partial Module modMain
                                 ' The version is stored on oSPM and is not compared with anything
                                 ' here, so files are parsed the same way whatever version they
                                 ' carry.
-                                oSPM.AppVersion = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                oSPM.AppVersion = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                 iPos = iEndPos + sAppVersionEnd.Length
                             End If
                         End If
@@ -505,8 +504,8 @@ Partial Module modMain
                                                                     ' EntryName uses the same two-layer decryption as
                                                                     ' AppName, with GVar.Pwd removed first and
                                                                     ' GVar.HomeSite second.
-                                                                    oSPM.PasswordList(iCnt).EntryName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).EntryName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sEntryNameEnd.Length
                                                                 End If
                                                             End If
@@ -524,8 +523,8 @@ Partial Module modMain
                                                                     sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
                                                                     ' LoginName is encrypted with the same two layers as
                                                                     ' EntryName.
-                                                                    oSPM.PasswordList(iCnt).LoginName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).LoginName = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sLoginNameEnd.Length
                                                                 End If
                                                             End If
@@ -544,8 +543,8 @@ Partial Module modMain
                                                                     ' The creation date is stored encrypted like the
                                                                     ' names. The day counts and flags read next are
                                                                     ' plain text.
-                                                                    oSPM.PasswordList(iCnt).NameDateCreated = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).NameDateCreated = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sNameDateCreatedEnd.Length
                                                                 End If
                                                             End If
@@ -904,8 +903,8 @@ Partial Module modMain
                                                                                                         ' Each excluded string is stored encrypted in its
                                                                                                         ' own ExcChar tag and is decrypted with the same two
                                                                                                         ' layers as the other text fields.
-                                                                                                        oSPM.PasswordList(iCnt).NameGenSetup.ExcludeChars(iECCnt) = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                                                        If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                                                        oSPM.PasswordList(iCnt).NameGenSetup.ExcludeChars(iECCnt) = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                                                        If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                                                         iPos = iEndPos + sExcCharEnd.Length
                                                                                                     Else
                                                                                                         'EndTag not found for this entry.
@@ -952,8 +951,8 @@ Partial Module modMain
                                                                     ' The stored password uses the same two-layer
                                                                     ' decryption as the other text fields. A value that
                                                                     ' fails to decrypt fails the whole load.
-                                                                    oSPM.PasswordList(iCnt).Password = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).Password = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPasswordEnd.Length
                                                                 End If
                                                             End If
@@ -971,8 +970,8 @@ Partial Module modMain
                                                                     sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
                                                                     ' PwdDateCreated is stored encrypted, like
                                                                     ' NameDateCreated.
-                                                                    oSPM.PasswordList(iCnt).PwdDateCreated = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).PwdDateCreated = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPwdDateCreatedEnd.Length
                                                                 End If
                                                             End If
@@ -1300,8 +1299,8 @@ Partial Module modMain
                                                                                                         'Increment the Exclude Characters (ECs) Counter and Increase the list.
                                                                                                         iECCnt += 1 : ReDim Preserve oSPM.PasswordList(iCnt).PwdGenSetup.ExcludeChars(iECCnt)
                                                                                                         sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
-                                                                                                        oSPM.PasswordList(iCnt).PwdGenSetup.ExcludeChars(iECCnt) = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                                                        If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                                                        oSPM.PasswordList(iCnt).PwdGenSetup.ExcludeChars(iECCnt) = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                                                        If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                                                         iPos = iEndPos + sExcCharEnd.Length
                                                                                                     Else
                                                                                                         'EndTag not found for this entry.
@@ -1348,8 +1347,8 @@ Partial Module modMain
                                                                     sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
                                                                     ' The note is decrypted as a single block containing
                                                                     ' everything between its tags.
-                                                                    oSPM.PasswordList(iCnt).PasswordNote = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).PasswordNote = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sPasswordNoteEnd.Length
                                                                 End If
                                                             End If
@@ -1367,8 +1366,8 @@ Partial Module modMain
                                                                     sXML = sLoadFile.Substring(iPos, iEndPos - (iPos))
                                                                     ' ChangeHistory is the last field read for an entry.
                                                                     ' It is decrypted as a single block, like the note.
-                                                                    oSPM.PasswordList(iCnt).ChangeHistory = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sErr), "", GVar.HomeSite, sTemp)
-                                                                    If Not String.Equals(sErr, String.Empty) OrElse Not String.Equals(sTemp, String.Empty) Then Return Nothing
+                                                                    oSPM.PasswordList(iCnt).ChangeHistory = SPMTool.Decrypt(SPMTool.Decrypt(sXML, "", GVar.Pwd, sInnerError), "", GVar.HomeSite, sOuterError)
+                                                                    If Not String.Equals(sInnerError, String.Empty) OrElse Not String.Equals(sOuterError, String.Empty) Then Return Nothing
                                                                     iPos = iEndPos + sChangeHistoryEnd.Length
                                                                 End If
                                                             End If
