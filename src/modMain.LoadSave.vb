@@ -17,8 +17,8 @@ Partial Module modMain
         Dim fs As IO.FileStream
         Dim sr As IO.StreamReader
         Dim bKnownFile As Boolean
-        Dim Pos1 As Integer
-        Dim Pos2 As Integer
+        Dim iHintsStart As Integer
+        Dim iHintsEnd As Integer
         Dim iLength As Integer
         Dim sHashStart As String
         Dim sHashEnd As String
@@ -50,12 +50,12 @@ Partial Module modMain
                         sHashEnd = Hash("</Hints>")
                         iLength = sWorkHints.Length
                         'extract the hints string
-                        Pos1 = sWorkHints.IndexOf(sHashStart)
-                        If Pos1 >= 0 Then
-                            If Pos1 + sHashStart.Length <= iLength Then
-                                Pos2 = sWorkHints.IndexOf(sHashEnd, Pos1 + sHashStart.Length)
-                                If Pos2 >= 0 Then
-                                    sWorkHints = sWorkHints.Substring(Pos1 + sHashStart.Length, Pos2 - (Pos1 + sHashStart.Length))
+                        iHintsStart = sWorkHints.IndexOf(sHashStart)
+                        If iHintsStart >= 0 Then
+                            If iHintsStart + sHashStart.Length <= iLength Then
+                                iHintsEnd = sWorkHints.IndexOf(sHashEnd, iHintsStart + sHashStart.Length)
+                                If iHintsEnd >= 0 Then
+                                    sWorkHints = sWorkHints.Substring(iHintsStart + sHashStart.Length, iHintsEnd - (iHintsStart + sHashStart.Length))
 
                                     ' read the file header
                                     GVar.FileHeader = Trim(sr.ReadLine)
@@ -386,8 +386,8 @@ Partial Module modMain
 
     Friend Function SaveSPMFile(ByVal sFileName As String, ByVal pmo As clsPasswordManager) As Boolean
 
-        Dim sHTHints As String = Hash("<Hints>")
-        Dim eHTHints As String = Hash("</Hints>")
+        Dim sHintsHdr As String = Hash("<Hints>")
+        Dim sHintsTrl As String = Hash("</Hints>")
 
         Dim iLoop1, iLoop2 As Integer
         Dim sPassword As String
@@ -470,8 +470,8 @@ Partial Module modMain
         Dim sSpecialsConfigTrl As String
         Dim sExcludeCharsHdr As String
         Dim sExcludeCharsTrl As String
-        Dim sExcChardHdr As String
-        Dim sExcChardTrl As String
+        Dim sExcCharHdr As String
+        Dim sExcCharTrl As String
         Dim sPasswordNoteHdr As String
         Dim sPasswordNoteTrl As String
         Dim sChangeHistoryHdr As String
@@ -553,8 +553,8 @@ Partial Module modMain
         sSpecialsConfigTrl = Hash("</SpecialsConfig>")
         sExcludeCharsHdr = Hash("<ExcludeChars>")
         sExcludeCharsTrl = Hash("</ExcludeChars>")
-        sExcChardHdr = Hash("<ExcChar>")
-        sExcChardTrl = Hash("</ExcChar>")
+        sExcCharHdr = Hash("<ExcChar>")
+        sExcCharTrl = Hash("</ExcChar>")
         sPasswordNoteHdr = Hash("<PasswordNote>")
         sPasswordNoteTrl = Hash("</PasswordNote>")
         sChangeHistoryHdr = Hash("<ChangeHistory>")
@@ -580,7 +580,7 @@ Partial Module modMain
             With pmo
                 'only the Hints section is not encrypted with the password
                 sEncryptedValue = Encrypt(Encrypt(sHints, "", GVar.HomeSite, sInnerError), "", "", sOuterError)
-                sElemHdr = sHTHints & sEncryptedValue & eHTHints & vbCrLf
+                sElemHdr = sHintsHdr & sEncryptedValue & sHintsTrl & vbCrLf
                 sbFileBlock.Append(sElemHdr)
                 sElemHdr = "Simple Password Manager 1.0"
                 sEncryptedValue = Encrypt(Encrypt(sElemHdr, "", GVar.HomeSite, sInnerError), "", sPassword, sOuterError)
@@ -774,7 +774,7 @@ Partial Module modMain
 
                                             sElemHdr = String.Empty
                                             sEncryptedValue = Encrypt(Encrypt(.ExcludeChars(iLoop2), "", GVar.HomeSite, sInnerError), "", sPassword, sOuterError)
-                                            sElemHdr = sElemHdr + sExcChardHdr + sEncryptedValue + sExcChardTrl
+                                            sElemHdr = sElemHdr + sExcCharHdr + sEncryptedValue + sExcCharTrl
 
                                             sbFileBlock.Append(sElemHdr)
                                         Next
@@ -914,7 +914,7 @@ Partial Module modMain
 
                                             sElemHdr = String.Empty
                                             sEncryptedValue = Encrypt(Encrypt(.ExcludeChars(iLoop2), "", GVar.HomeSite, sInnerError), "", sPassword, sOuterError)
-                                            sElemHdr = sElemHdr + sExcChardHdr + sEncryptedValue + sExcChardTrl
+                                            sElemHdr = sElemHdr + sExcCharHdr + sEncryptedValue + sExcCharTrl
 
                                             sbFileBlock.Append(sElemHdr)
                                         Next
