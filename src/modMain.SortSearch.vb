@@ -1,10 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Imports System.IO.Path
 Imports System.Text
-Imports Microsoft.Win32
-Imports System.Drawing.Drawing2D
 
 Partial Module modMain
 
@@ -25,7 +22,7 @@ Partial Module modMain
         ' sorted and the caller gets no signal.
         Try
             Dim sCompare As String
-            Dim tmpString As String, tmpLoop As String, tmpCompare As String
+            Dim tmpLoop As String, tmpCompare As String
             Dim iLenLoop As Integer, iLenCompare As Integer
             Dim tmpElement As clsPasswordElement
             Dim tmpLast As Integer, tmpFirst As Integer
@@ -35,8 +32,7 @@ Partial Module modMain
             ' iFirst 0 and iLast 5 it is taken from entry 2.
             sCompare = Trim(PasswordList((iFirst + iLast) \ 2).EntryName)
             Do
-                tmpString = Trim(PasswordList(tmpFirst).EntryName)
-                tmpLoop = tmpString
+                tmpLoop = Trim(PasswordList(tmpFirst).EntryName)
                 tmpCompare = sCompare
                 iLenLoop = tmpLoop.Length
                 iLenCompare = tmpCompare.Length
@@ -53,8 +49,7 @@ Partial Module modMain
                 ' range, so this scan stays within it.
                 Do While String.Compare(tmpLoop, tmpCompare, True) < 0
                     tmpFirst += 1
-                    tmpString = Trim(PasswordList(tmpFirst).EntryName)
-                    tmpLoop = tmpString
+                    tmpLoop = Trim(PasswordList(tmpFirst).EntryName)
                     tmpCompare = sCompare
                     iLenLoop = tmpLoop.Length
                     iLenCompare = tmpCompare.Length
@@ -66,8 +61,7 @@ Partial Module modMain
                     String.Intern(tmpLoop)
                     String.Intern(tmpCompare)
                 Loop
-                tmpString = Trim(PasswordList(tmpLast).EntryName)
-                tmpLoop = tmpString
+                tmpLoop = Trim(PasswordList(tmpLast).EntryName)
                 tmpCompare = sCompare
                 iLenLoop = tmpLoop.Length
                 iLenCompare = tmpCompare.Length
@@ -81,8 +75,7 @@ Partial Module modMain
                 ' Mirror scan from the right, stopping on the first entry not above the pivot.
                 Do While String.Compare(tmpLoop, tmpCompare, True) > 0
                     tmpLast -= 1
-                    tmpString = Trim(PasswordList(tmpLast).EntryName)
-                    tmpLoop = tmpString
+                    tmpLoop = Trim(PasswordList(tmpLast).EntryName)
                     tmpCompare = sCompare
                     iLenLoop = tmpLoop.Length
                     iLenCompare = tmpCompare.Length
@@ -118,7 +111,7 @@ Partial Module modMain
     ''' range empties or an exception occurs. With duplicate names any one of the matches may be
     ''' returned.
     ''' </summary>
-    Public Sub BinSearchPasswordList(ByRef PasswordList() As clsPasswordElement, ByVal sKey As String, ByVal iLow As Integer, ByVal iHigh As Integer, ByRef iPosition As Integer, ByVal bCase As Boolean)
+    Public Sub BinSearchPasswordList(ByRef PasswordList() As clsPasswordElement, ByVal sKey As String, ByVal iLow As Integer, ByVal iHigh As Integer, ByRef iPosition As Integer, ByVal bIgnoreCase As Boolean)
         Dim iMid As Integer
         Try
             If Not sKey Is Nothing AndAlso String.IsInterned(sKey) Is Nothing Then String.Intern(sKey)
@@ -138,22 +131,22 @@ Partial Module modMain
                     sMidName = Space(sPadKey.Length - sMidName.Length) & sMidName
                 End If
 
-                ' When bCase is True the comparison ignores case; when False it is case-sensitive.
-                If bCase = True Then
+                ' With bIgnoreCase False the comparison is case-sensitive.
+                If bIgnoreCase = True Then
                     If String.Compare(sPadKey, sMidName, True) = 0 Then
                         iPosition = iMid
                     ElseIf String.Compare(sPadKey, sMidName, True) < 0 Then
-                        BinSearchPasswordList(PasswordList, sKey, iLow, iMid - 1, iPosition, bCase)
+                        BinSearchPasswordList(PasswordList, sKey, iLow, iMid - 1, iPosition, bIgnoreCase)
                     Else
-                        BinSearchPasswordList(PasswordList, sKey, iMid + 1, iHigh, iPosition, bCase)
+                        BinSearchPasswordList(PasswordList, sKey, iMid + 1, iHigh, iPosition, bIgnoreCase)
                     End If
                 Else
                     If String.Compare(sPadKey, sMidName, False) = 0 Then
                         iPosition = iMid
                     ElseIf String.Compare(sPadKey, sMidName, False) < 0 Then
-                        BinSearchPasswordList(PasswordList, sKey, iLow, iMid - 1, iPosition, bCase)
+                        BinSearchPasswordList(PasswordList, sKey, iLow, iMid - 1, iPosition, bIgnoreCase)
                     Else
-                        BinSearchPasswordList(PasswordList, sKey, iMid + 1, iHigh, iPosition, bCase)
+                        BinSearchPasswordList(PasswordList, sKey, iMid + 1, iHigh, iPosition, bIgnoreCase)
                     End If
                 End If
             Else
