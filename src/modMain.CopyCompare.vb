@@ -2,7 +2,7 @@ Partial Module modMain
 
 #Region "Subroutine: 'CopyPMO'"
 	''' <summary>
-	''' Makes a copy of AN Password Manager object in a variable.
+	''' Makes a copy of a Password Manager object in a variable.
 	''' </summary>
 	''' <param name="ToObject">The Password Manager object variable to copy to.</param>
 	''' <param name="FromObject">The Password Manager object to copy from.</param>
@@ -61,7 +61,7 @@ Partial Module modMain
 
 #Region "Function: 'CopyPwdEntry'"
 	''' <summary>
-	''' Makes a copy of A Password Manager password entry in a variable.
+	''' Makes a copy of a Password Manager password entry in a variable.
 	''' </summary>
 	''' <param name="ToEntry">The Password Manager password entry to copy to.</param>
 	''' <param name="FrEntry">The Password Manager password entry to copy from.</param>

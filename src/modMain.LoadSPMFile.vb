@@ -2,8 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.IO
-Imports System.IO.File
-Imports Microsoft.VisualBasic
 
 
 Partial Module modMain
