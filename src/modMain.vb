@@ -17,11 +17,9 @@ Partial Module modMain
     '-------------------------------------------------------------------------------
     Friend gsError As String
     '   Application version numbers
+    ' These fields are set when the module is first used. Val reads text that is not a number,
+    ' such as the empty string of a failed Decrypt, as 0, so the module always initializes.
     Friend giMajor As Integer = CInt(Val(Decrypt("KXYW=OJK<xKo^\CaJ]e[", "", "", gsError)))
-    ''' <summary>
-    ''' These fields are set when the module is first used. Val reads text that is not a number,
-    ''' such as the empty string of a failed Decrypt, as 0, so the module always initializes.
-    ''' </summary>
     Friend giMinor As Integer = CInt(Val(Decrypt("[jhYb=PAJH;jRFlsi]z[", "", "", gsError)))
     Friend giBuild As Integer = CInt(Val(Decrypt("KXYW=OJK<xKo^\CaJ]e[", "", "", gsError)))
     '   Application Version
