@@ -13,7 +13,7 @@ Partial Module modMain
         ' save existing password, so in case of an error we can restore it
         Dim sFilePwd As String = GVar.Pwd
         Dim sVerifyHashTag As String
-        Dim sVerifyString As String
+        Dim sLabelText As String
         Dim fs As IO.FileStream
         Dim sr As IO.StreamReader
         Dim bKnownFile As Boolean
@@ -123,28 +123,28 @@ Partial Module modMain
                     frmLogin = New clsLogin
                     With frmLogin
 
-                        sVerifyString = "tl;DTmefGBxZ?iPDXNaSiyFF]c<GsfYmmWBioUQ]>kQc<XW]V["
-                        .Text = Decrypt(sVerifyString, "", "", sOuterError)
+                        sLabelText = "tl;DTmefGBxZ?iPDXNaSiyFF]c<GsfYmmWBioUQ]>kQc<XW]V["
+                        .Text = Decrypt(sLabelText, "", "", sOuterError)
 
                         ' opening the configuration file
 
                         If Trim(sFileName.ToLower) = "config.spd" Then
 
-                            sVerifyString = "?TyF^FKh_^iKubhjsjvTDjaSU_HwrjY>vG[]`["
-                            .labLogin.Text = Decrypt(sVerifyString, "", "", sOuterError)
+                            sLabelText = "?TyF^FKh_^iKubhjsjvTDjaSU_HwrjY>vG[]`["
+                            .labLogin.Text = Decrypt(sLabelText, "", "", sOuterError)
 
                         Else
                             ' just a normal open
 
-                            sVerifyString = "KuRoHzM\oD[cmgH;]W>pW?I<GOnQVUwHsQwmgevUMhG[]"
-                            .labLogin.Text = Decrypt(sVerifyString, "", "", sOuterError)
+                            sLabelText = "KuRoHzM\oD[cmgH;]W>pW?I<GOnQVUwHsQwmgevUMhG[]"
+                            .labLogin.Text = Decrypt(sLabelText, "", "", sOuterError)
 
                         End If
 
                         String.Intern(GVar.Hints)
                         If Not String.Equals(Trim(GVar.Hints), String.Empty) Then
-                            sVerifyString = "klX\NSHjKC`bGiCTZxBYGwV[]"
-                            .labHints.Text = Decrypt(sVerifyString, "", "", sOuterError)
+                            sLabelText = "klX\NSHjKC`bGiCTZxBYGwV[]"
+                            .labHints.Text = Decrypt(sLabelText, "", "", sOuterError)
                             .labHints.Visible = True
                         Else
                             .labHints.Visible = False
