@@ -164,8 +164,8 @@ Partial Module modMain
                     ' Both case flags set, or both cleared, mean mixed case, so all ten vowels and
                     ' all 52 letters are tested; otherwise only the chosen case's half is tested.
                     If (.UseUpperCase AndAlso .UseLowerCase) OrElse (Not .UseUpperCase AndAlso Not .UseLowerCase) Then 'all vowels are needed
-                        ' VowelsExcluded ends True only if every vowel of the active case is excluded;
-                        ' the first vowel not found clears it.
+                        ' VowelsExcluded ends True only if every vowel of the active case is
+                        ' excluded; the first vowel not found clears it.
                         VowelsExcluded = True
                         For I = 0 To 9 '10
                             If Array.BinarySearch(Excludes, Vowels(I)) < 0 Then 'vowels is not found, so it is not excluded.
@@ -174,8 +174,8 @@ Partial Module modMain
                             End If
                         Next
 
-                        ' LettersExcluded ends True only if every letter of the active case is excluded,
-                        ' which leaves no letter to draw.
+                        ' LettersExcluded ends True only if every letter of the active case is
+                        ' excluded, which leaves no letter to draw.
                         LettersExcluded = True
                         For I = 0 To 51 '52
                             If Array.BinarySearch(Excludes, Letters(I)) < 0 Then 'letter is not found, so it is not excluded.
@@ -870,9 +870,9 @@ Partial Module modMain
                                             'that means that the next letter must not be the same as the referred char
                                             If LetterChar = Prev Then
                                                 ' Unlike the other cases, this replacement is not
-                                                ' gated on VowelsExcluded. If every lowercase vowel is
-                                                ' excluded, the check below rejects the replacement
-                                                ' and the loop draws again.
+                                                ' gated on VowelsExcluded. If every lowercase vowel
+                                                ' is excluded, the check below rejects the
+                                                ' replacement and the loop draws again.
                                                 LetterChar = Vowels(Randomizer.Next(5, 10))
                                             End If
                                     End Select
@@ -912,9 +912,9 @@ Partial Module modMain
                     'First remove the excluded digits from the randomizable digits array:
                     ia = -1
                     ' TotalLetters is reused as the digit pool. ia restarts at -1, so the first
-                    ' ReDim Preserve shrinks the array to one element, and the array ends up
-                    ' holding exactly the allowed digits. DigitsExcluded being False guarantees there
-                    ' is at least one.
+                    ' ReDim Preserve shrinks the array to one element, and the array ends up holding
+                    ' exactly the allowed digits. DigitsExcluded being False guarantees there is at
+                    ' least one.
                     For I = 0 To Digits.Length - 1 '10
 
                         If ExcludesCount > 0 Then 'the excludes array is typed:
@@ -1099,10 +1099,10 @@ Partial Module modMain
 
                                             ' The smaller group gets step 1 and the larger emits
                                             ' larger \ smaller chars per round, with digits before
-                                            ' letters. For example, LettersMixed 2 and DigitsMixed 4 give D D L
-                                            ' D D L. The remainder of the integer division comes
-                                            ' out in the later rounds: LettersMixed 2 and DigitsMixed 5 give D
-                                            ' D L D D L D.
+                                            ' letters. For example, LettersMixed 2 and DigitsMixed 4
+                                            ' give D D L D D L. The remainder of the integer
+                                            ' division comes out in the later rounds: LettersMixed 2
+                                            ' and DigitsMixed 5 give D D L D D L D.
                                             If LettersMixed <= DigitsMixed Then
                                                 StepA = 1
                                                 StepB = DigitsMixed \ LettersMixed
@@ -1117,11 +1117,11 @@ Partial Module modMain
                                             IndexA = LettersCount - LettersMixed - 1
                                             IndexB = -1
 
-                                            ' LettersMixed + DigitsMixed rounds are always enough. Each round
-                                            ' emits at least one char from every group not yet
-                                            ' used up, so every mixable char is placed once and K
-                                            ' ends at LettersMixed + DigitsMixed - 1. Rounds after both groups
-                                            ' run out emit nothing.
+                                            ' LettersMixed + DigitsMixed rounds are always enough.
+                                            ' Each round emits at least one char from every group
+                                            ' not yet used up, so every mixable char is placed once
+                                            ' and K ends at LettersMixed + DigitsMixed - 1. Rounds
+                                            ' after both groups run out emit nothing.
                                             For I = 0 To (LettersMixed + DigitsMixed - 1)
                                                 For J = 0 To StepB - 1
                                                     IndexB += 1
@@ -1153,8 +1153,9 @@ Partial Module modMain
                                                     StepD = 1
                                                 End If
 
-                                                ' MixedBuffer is a separate buffer because Mixed is still
-                                                ' being read while the combined sequence is written.
+                                                ' MixedBuffer is a separate buffer because Mixed is
+                                                ' still being read while the combined sequence is
+                                                ' written.
                                                 Dim MixedBuffer(LettersMixed + DigitsMixed + SpecialsMixed - 1) As Integer
                                                 K = -1
 
@@ -1181,7 +1182,8 @@ Partial Module modMain
                                                 Next
 
                                                 ' ReDim without Preserve drops Mixed's old contents;
-                                                ' the loop below copies MixedBuffer over every element.
+                                                ' the loop below copies MixedBuffer over every
+                                                ' element.
                                                 ReDim Mixed(LettersMixed + DigitsMixed + SpecialsMixed - 1)
 
                                                 For I = 0 To (LettersMixed + DigitsMixed + SpecialsMixed - 1)
@@ -1263,12 +1265,13 @@ Partial Module modMain
                                         K = -1
 
                                         ' The three-group Result is laid out in this order: the
-                                        ' unmixed letters, then Mixed's first LettersMixed + DigitsMixed chars,
-                                        ' then the unmixed digits from index DigitsMixed, then Mixed's
-                                        ' last SpecialsMixed chars, then the unmixed specials from index
-                                        ' SpecialsMixed. K runs through Mixed across those blocks, so Mixed is
-                                        ' emitted once and in order. The total is LettersCount +
-                                        ' DigitsCount + SpecialsCount, which is x.
+                                        ' unmixed letters, then Mixed's first LettersMixed +
+                                        ' DigitsMixed chars, then the unmixed digits from index
+                                        ' DigitsMixed, then Mixed's last SpecialsMixed chars, then
+                                        ' the unmixed specials from index SpecialsMixed. K runs
+                                        ' through Mixed across those blocks, so Mixed is emitted
+                                        ' once and in order. The total is LettersCount + DigitsCount
+                                        ' + SpecialsCount, which is x.
                                         If LettersCount > 0 AndAlso (LettersCount - LettersMixed) > 0 Then
                                             For I = 0 To LettersCount - LettersMixed - 1
                                                 ib += 1
@@ -1389,11 +1392,11 @@ Partial Module modMain
 
                                     If (LettersCount > 0 AndAlso Not LettersExcluded AndAlso DigitsCount > 0 AndAlso Not DigitsExcluded) Then
 
-                                        ' Here 6 letters and 4 digits at MixLevel 50 give LettersMixed 3
-                                        ' and DigitsMixed 2, both steps 1. Result becomes L0 L1 L2 D0 L3
-                                        ' D1 L4 L5 D2 D3: the fixed letters, the interleaved
-                                        ' section (letters only once the mixed digits run out),
-                                        ' then the remaining digits.
+                                        ' Here 6 letters and 4 digits at MixLevel 50 give
+                                        ' LettersMixed 3 and DigitsMixed 2, both steps 1. Result
+                                        ' becomes L0 L1 L2 D0 L3 D1 L4 L5 D2 D3: the fixed letters,
+                                        ' the interleaved section (letters only once the mixed
+                                        ' digits run out), then the remaining digits.
                                         Dim LettersMixed As Integer = CInt(LettersCount / 100 * .MixLevel)
                                         If LettersMixed = 0 Then LettersMixed = 1
 
@@ -1437,8 +1440,8 @@ Partial Module modMain
                                             Next
                                         Next
 
-                                        ' The digits not taken into the mix, from index DigitsMixed on,
-                                        ' close the password.
+                                        ' The digits not taken into the mix, from index DigitsMixed
+                                        ' on, close the password.
                                         If DigitsCount - DigitsMixed > 0 Then
                                             For I = DigitsMixed To DigitsCount - 1
                                                 ib += 1
@@ -1641,9 +1644,9 @@ Partial Module modMain
                                 If (DigitsCount > 0 AndAlso Not DigitsExcluded AndAlso SpecialsCount > 0 AndAlso Not SpecialsExcluded) Then
 
                                     ' With no letters, digits take the letters' role: the first
-                                    ' DigitsCount - DigitsMixed digits stay fixed, the last DigitsMixed are
-                                    ' interleaved with the first SpecialsMixed specials, and the rest of
-                                    ' the specials follow.
+                                    ' DigitsCount - DigitsMixed digits stay fixed, the last
+                                    ' DigitsMixed are interleaved with the first SpecialsMixed
+                                    ' specials, and the rest of the specials follow.
                                     Dim DigitsMixed As Integer = CInt(DigitsCount / 100 * .MixLevel)
                                     If DigitsMixed = 0 Then DigitsMixed = 1
 
